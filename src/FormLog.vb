@@ -1,0 +1,6 @@
+''' <summary>
+''' Its only control, RichTextBoxLog, is set up in the designer part.
+''' </summary>
+Public Class FormLog
+
+End Class
