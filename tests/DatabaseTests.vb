@@ -1,0 +1,98 @@
+''' <summary>Jobs 7, 8, 9, 11, 14, 16, 18: the grids loaded from the SQL Server stand-in.</summary>
+Public Class DatabaseTests
+    Public Sub ExportLoadShowsMarkedInvoicesWithDepositWeightAndContacts()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataExport_Click")
+        Dim grid = form.DataGridHead
+        Check.Equal("", Dialogs.All, "messages")
+        Check.Equal(4, grid.RowCount, "marked invoices")
+        Check.Equal("Počet zásilek: 4", form.LblPocetZasilek.Text)
+        Check.Equal("2026001", UI.Column(grid, 0, "VarSym"))
+        Check.Equal(1500D, CDec(grid.Rows(0).Cells("KcCelkem").Value), "total with deposit")
+        Check.Equal("DR", UI.Column(grid, 0, "Pozn2"))
+        Check.Equal("0.8", UI.Column(grid, 0, "Pozn"))
+        Check.Equal(4, form.DataGridViewAD.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow), "address book")
+        Check.IsTrue(form.BtnPodaniOnlineExport.Enabled AndAlso form.BtnPPLexport.Enabled AndAlso Not form.BtnGLSexport.Enabled, "export buttons by licence")
+    End Sub
+
+    Public Sub DeleteLineRemovesChosenRowAndCounts()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataExport_Click")
+        form.DataGridHead.CurrentCell = form.DataGridHead.Rows(1).Cells("VarSym")
+        Dim chosen = form.DataGridHead.CurrentRow.Cells("VarSym").Value
+        UI.Click(form, "BtnDeleteLine_Click")
+        Check.Equal(3, form.DataGridHead.RowCount)
+        Check.IsTrue(form.DataGridHead.Rows.Cast(Of DataGridViewRow).All(Function(r) Not chosen.Equals(r.Cells("VarSym").Value)), "chosen row removed")
+        Check.Equal("Počet zásilek: 3", form.LblPocetZasilek.Text)
+    End Sub
+
+    Public Sub EnteringRowShowsAddressBookPhoneAndEmail()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataExport_Click")
+        form.DataGridHead.CurrentCell = form.DataGridHead.Rows(0).Cells("VarSym")
+        Application.DoEvents()
+        Check.Equal("Telefon: +420 777 123 456", form.LblTelefon.Text)
+        Check.Equal("Email: jan.novak@example.com", form.LblEmail.Text)
+        form.DataGridHead.CurrentCell = form.DataGridHead.Rows(1).Cells("VarSym")
+        Application.DoEvents()
+        Check.Equal("Telefon: 603 111 222", form.LblTelefon.Text)
+        Check.IsTrue(Not form.LblEmail.Visible, "no e-mail in the address book")
+    End Sub
+
+    Public Sub ImportLoadShowsShippedInvoicesNewestFirst()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataImport_Click")
+        Check.Equal("", Dialogs.All, "messages")
+        Check.Equal(6, form.DataGridHead.RowCount)
+        Check.Equal("2026005", UI.Column(form.DataGridHead, 0, "VarSym"))
+        Check.Equal("2026004", UI.Column(form.DataGridHead, 5, "VarSym"))
+        Check.Equal("Počet faktur: 6", form.LblPocetZasilek.Text)
+        Check.IsTrue(form.DataGridCsvImport.Visible AndAlso form.DataGridHead.ReadOnly, "import layout")
+    End Sub
+
+    Public Sub SmsLoadPutsPhoneNumbersInPozn2()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataSMS_Click")
+        Dim grid = form.DataGridHead
+        Check.Equal("777123456", UI.Column(grid, 0, "Pozn2"))
+        Check.Equal("603111222", UI.Column(grid, 1, "Pozn2"))
+        Check.Equal("chybí tel. číslo", UI.Column(grid, 2, "Pozn2"))
+        Check.Equal("602111222", UI.Column(grid, 3, "Pozn2"))
+        Check.Equal("Počet SMS: 4", form.LblPocetZasilek.Text)
+    End Sub
+
+    Public Sub EmailLoadPutsAddressesInUtvar2()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnLoadDataEmail_Click")
+        Dim grid = form.DataGridHead
+        Check.Equal("jan.novak@example.com", UI.Column(grid, 0, "Utvar2"))
+        Check.Equal("chybí email", UI.Column(grid, 1, "Utvar2"))
+        Check.Equal("objednavky@gama.example", UI.Column(grid, 3, "Utvar2"))
+        Check.Equal("Počet emailů: 4", form.LblPocetZasilek.Text)
+    End Sub
+
+    Public Sub DeliveryCheckLoadTakesCarrierPrefixAndDateRange()
+        Dim form = UI.Start()
+        form.RB_DR.Checked = True
+        Check.Equal("2", form.TextBoxDatumMin.Text)
+        Check.Equal("20", form.TextBoxDatumMax.Text)
+        UI.Click(form, "BtnLoadDataKD_Click")
+        Dim grid = form.DataGridHead
+        Check.Equal("", Dialogs.All, "messages")
+        Check.Equal(2, grid.RowCount)
+        Check.Equal("DR123456789CZ", UI.Column(grid, 0, "Pozn2"))
+        Check.Equal("NP555555555CZ", UI.Column(grid, 1, "Pozn2"))
+        Check.Equal("Netestováno", UI.Column(grid, 0, "Utvar2"))
+        form.RB_RR.Checked = True
+        form.TextBoxDatumMin.Text = "9"
+        UI.Click(form, "BtnLoadDataKD_Click")
+        Check.Contains("V zadaném rozsahu datumů nebyly nalezeny žádné záznamy.", Dialogs.All)
+    End Sub
+
+    Public Sub WrongLoginShowsTheServersRefusal()
+        Dim form = UI.Start()
+        UI.Setting(form, "Password", "wrong")
+        UI.Click(form, "BtnLoadDataExport_Click")
+        Check.Contains("Chyba 139: Došlo k chybě SQL! Login failed for user 'telvotix'.", Dialogs.All)
+    End Sub
+End Class
