@@ -47,6 +47,7 @@ services
 case "${1:-}" in
   test)
     cd tests/bin/Release/net48
+    mkdir -p export c:
     xvfb-run -a -s "-screen 0 1700x1100x24" mono TelvoTix.Tests.exe ;;
   start)
     cd src/bin/Release/net48

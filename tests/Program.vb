@@ -72,7 +72,7 @@ Module UI
 
     ''' <summary>A private field of the form, such as a setting read from options.ini.</summary>
     Function Field(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(target)
     End Function
 
     ''' <summary>Changes a setting that RefreshOptions read into its buffer.</summary>
