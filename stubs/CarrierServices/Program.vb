@@ -103,8 +103,8 @@ Module Program
                 stream.Flush()
             End Using
         Catch ex As IOException
-        Catch ex As System.Security.Authentication.AuthenticationException
-            Console.WriteLine("TLS: " & ex.Message)
+        Catch ex As Exception
+            Console.WriteLine("Request failed: " & ex.Message)
         End Try
     End Sub
 
