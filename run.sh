@@ -9,9 +9,9 @@ export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1 STANDIN_STAT
 
 install() {
   if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v gcc >/dev/null \
-     || ! command -v xdg-open >/dev/null || ! /usr/bin/python3 -c 'import aiosmtpd' 2>/dev/null; then
+     || ! command -v xdg-open >/dev/null || ! command -v dillo >/dev/null || ! /usr/bin/python3 -c 'import aiosmtpd' 2>/dev/null; then
     apt-get update -qq
-    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb xauth gcc xdg-utils python3-aiosmtpd openssl ca-certificates ca-certificates-mono >/dev/null
+    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb xauth gcc xdg-utils dillo python3-aiosmtpd openssl ca-certificates ca-certificates-mono >/dev/null
   fi
 }
 
@@ -70,10 +70,10 @@ case "${1:-}" in
   test)
     cd tests/bin/Release/net48
     mkdir -p export c:
-    xvfb-run -a -s "-screen 0 1700x1100x24" mono TelvoTix.Tests.exe ;;
+    xvfb-run -a -s "-screen 0 1920x1200x24" mono TelvoTix.Tests.exe ;;
   start)
     cd src/bin/Release/net48
     mkdir -p export c:
-    if [ -n "${DISPLAY:-}" ]; then exec mono TelvoTix.exe; else exec xvfb-run -a -s "-screen 0 1700x1100x24" mono TelvoTix.exe; fi ;;
+    if [ -n "${DISPLAY:-}" ]; then exec mono TelvoTix.exe; else exec xvfb-run -a -s "-screen 0 1920x1200x24" mono TelvoTix.exe; fi ;;
   *) echo "usage: ./run.sh test|start"; exit 2 ;;
 esac

@@ -267,8 +267,8 @@ Partial Public Class Form1
                 MsgBox("Klikněte na číslo zásilky prosím!", MsgBoxStyle.Exclamation, "Chybná volba")
                 Exit Sub
             End If
-            ' Process.Start opens the URL with the default browser.
-            System.Diagnostics.Process.Start(sURL)
+            ' DefaultProgram.Open opens the URL with the default browser.
+            DefaultProgram.Open(sURL)
         Else
             If My.Computer.Network.IsAvailable = False Then
                 MsgBox("Chyba - v tuto chvíli nejste připojeni k internetu.", MsgBoxStyle.Critical, "Kontrola zásilek selhala")

@@ -254,9 +254,9 @@ Partial Public Class Form1
 
     Private Sub LicenčníPodmínkyToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LicenčníPodmínkyToolStripMenuItem.Click
         Try
-            ' If licence.txt is missing, or no program is set to open it, Process.Start throws.
+            ' If licence.txt is missing, or no program is set to open it, DefaultProgram.Open throws.
             ' The program then closes, because it may not be used without the licence terms.
-            Process.Start("licence.txt")
+            DefaultProgram.Open("licence.txt")
         Catch ex As Exception
             VB.MsgBox("V adresáři s programem chybí licenční podmínky. Program není možné používat bez souhlasu s licenčními podmínkami.", VB.MsgBoxStyle.Exclamation, "Chyba")
             Application.Exit()

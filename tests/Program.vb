@@ -81,6 +81,34 @@ Module UI
         buffer.Clear().Append(value)
     End Sub
 
+    ''' <summary>
+    ''' Puts a recording xdg-open first on PATH: each target handed to the default program is
+    ''' written as a line of the file whose path this returns, emptied here.
+    ''' </summary>
+    Function RecordDefaultProgram() As String
+        Dim folder = IO.Path.GetFullPath("default-program")
+        Dim record = IO.Path.Combine(folder, "opened")
+        Dim script = IO.Path.Combine(folder, "xdg-open")
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(script, "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & record & "'" & vbLf)
+        Process.Start("chmod", "+x '" & script & "'").WaitForExit()
+        IO.File.WriteAllText(record, "")
+        Dim path = Environment.GetEnvironmentVariable("PATH")
+        If Not path.StartsWith(folder & ":") Then Environment.SetEnvironmentVariable("PATH", folder & ":" & path)
+        Return record
+    End Function
+
+    ''' <summary>The targets recorded so far, waiting up to five seconds for the expected count.</summary>
+    Function Opened(record As String, expected As Integer) As String()
+        Dim waited = Stopwatch.StartNew()
+        Dim lines = IO.File.ReadAllLines(record)
+        While lines.Length < expected AndAlso waited.ElapsedMilliseconds < 5000
+            Threading.Thread.Sleep(50)
+            lines = IO.File.ReadAllLines(record)
+        End While
+        Return lines
+    End Function
+
     Function Column(grid As DataGridView, row As Integer, name As String) As String
         Return Convert.ToString(grid.Rows(row).Cells(name).Value, Globalization.CultureInfo.InvariantCulture)
     End Function

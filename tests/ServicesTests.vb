@@ -142,4 +142,19 @@ Public Class ServicesTests
         Check.Equal("Vydáno na pobočce", Status(grid, "Z 1234567890").Value)
         Check.Equal(Color.PaleGreen, Status(grid, "Z 1234567890").Style.BackColor)
     End Sub
+
+    Public Sub DoubleClickOnShipmentNumberOpensTrackingPage()
+        Dim record = UI.RecordDefaultProgram()
+        Dim form = LoadEmails()
+        Dim grid = form.DataGridHead
+        Dim onDoubleClick = GetType(DataGridView).GetMethod("OnCellContentDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each cell In {grid.Rows(0).Cells("Pozn2"), grid.Rows(2).Cells("Pozn2"), grid.Rows(3).Cells("Pozn2"), grid.Rows(0).Cells("Jmeno2")}
+            grid.CurrentCell = cell
+            onDoubleClick.Invoke(grid, {New DataGridViewCellEventArgs(cell.ColumnIndex, cell.RowIndex)})
+        Next
+        Check.Equal("http://www.postaonline.cz/trackandtrace/-/zasilka/DR123456789CZ|" &
+                    "http://www.ppl.cz/main2.aspx?cls=Package&idSearch=40712345678|" &
+                    "https://www.zasilkovna.cz/vyhledavani/Z 1234567890", String.Join("|", UI.Opened(record, 3)))
+        Check.Equal("Chybná volba: Klikněte na číslo zásilky prosím!", Dialogs.All)
+    End Sub
 End Class

@@ -73,6 +73,29 @@ Public Class StartTests
         Check.Equal(Application.ProductName & " " & Application.ProductVersion, about.Controls("LabelProductName").Text)
     End Sub
 
+    Public Sub LicenceTermsOpenInTheDefaultProgram()
+        Dim record = UI.RecordDefaultProgram()
+        Dim form = UI.Start()
+        UI.Click(form, "LicenčníPodmínkyToolStripMenuItem_Click")
+        Check.Equal("licence.txt", String.Join("|", UI.Opened(record, 1)))
+        Check.Equal("", Dialogs.All, "messages")
+        Check.IsTrue(form.Visible, "program keeps running")
+    End Sub
+
+    Public Sub MissingLicenceTermsEndTheProgram()
+        Dim record = UI.RecordDefaultProgram()
+        File.Move("licence.txt", "licence.txt.away")
+        Try
+            Dim form = UI.Start()
+            UI.Click(form, "LicenčníPodmínkyToolStripMenuItem_Click")
+            Check.Contains("V adresáři s programem chybí licenční podmínky.", Dialogs.All)
+            Check.IsTrue(form.IsDisposed OrElse Not form.Visible, "main window closed")
+            Check.Equal(0, UI.Opened(record, 0).Length, "nothing opened")
+        Finally
+            File.Move("licence.txt.away", "licence.txt")
+        End Try
+    End Sub
+
     Public Sub KonecEndsTheProgram()
         Dim form = UI.Start()
         UI.Click(form, "KonecToolStripMenuItem_Click")
