@@ -212,6 +212,7 @@ Partial Public Class Form1
                 CisloFaktury = DataGridHead.Rows(row).Cells("ID").Value
                 ' Fill appends rows to the table, so the previous invoice's items have to be
                 ' cleared first or they would appear in this email.
+                DataGridFa.DataSource = Nothing
                 dsPolozkyFA.Clear()
                 DataGridHead.Refresh()
                 ' Type chooses whether the items are loaded through OleDb or SqlClient. Both fill

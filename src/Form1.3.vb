@@ -169,6 +169,7 @@ Partial Public Class Form1
     'Funkce stazeni dat na Datagridhead
     Private Sub LoadDataDatagridHead()
         'Vycisteni Datagrid head
+        DataGridHead.DataSource = Nothing
         dsHealth.Clear()
         DataGridHead.Refresh()
         'Nacitani novych dat
@@ -208,6 +209,7 @@ Partial Public Class Form1
                 With DataGridHead
                     .DataSource = dsHealth
                     .DataMember = "Kolo"
+                    .Visible = True
                 End With
             Catch ex As Exception
                 VB.MsgBox(ex.Message)
@@ -230,6 +232,7 @@ Partial Public Class Form1
                 With DataGridHead
                     .DataSource = dsHealth
                     .DataMember = "Kolo"
+                    .Visible = True
                 End With
             Catch ex As Exception
                 VB.MsgBox("Došlo k chybě SQL! " & ex.Message, VB.MsgBoxStyle.Exclamation, "Chyba 139")

@@ -13,6 +13,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub LoadDataExport()
         DataGridHead.ReadOnly = False
+        DataGridHead.DataSource = Nothing
         dsHealth.Clear()
         DataGridHead.Refresh()
         LoadDataDatagridHead()
@@ -367,6 +368,7 @@ Partial Public Class Form1
     ''' call does not pile up rows.
     ''' </summary>
     Public Sub LoadDataAD()
+        DataGridViewAD.DataSource = Nothing
         dsAD.Clear()
         DataGridViewAD.Refresh()
         If Type.ToString = "TURC" Then
@@ -425,6 +427,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub RealHmotnost(FaPolID As String)
         '------------------ FaPol Load data --------------
+        DataGridViewFaPol.DataSource = Nothing
         dsFaPol.Clear()
         DataGridViewFaPol.Refresh()
         ' Kg starts from zero on every call, so each row gets only its own items.
@@ -487,6 +490,7 @@ Partial Public Class Form1
                     'Nic se neupravuje
                 Else
                     ' Cleared before each lookup, so the grid holds only this item's card.
+                    DataGridViewSkz.DataSource = Nothing
                     dsSkz.Clear()
                     DataGridViewSkz.Refresh()
 
@@ -574,7 +578,8 @@ Partial Public Class Form1
         If DataGridHead.CurrentRow Is Nothing Then
             MsgBox("Klikněte prosím nejdříve na řádek, který chcete smazat.", MsgBoxStyle.Information)
         Else
-            DataGridHead.Rows.Remove(DataGridHead.CurrentRow)
+            DataGridHead.EndEdit()
+            BindingContext(DataGridHead.DataSource, DataGridHead.DataMember).RemoveAt(DataGridHead.CurrentRow.Index)
 
             PocetZasilekExport()
         End If

@@ -207,6 +207,7 @@ Partial Public Class Form1
         dataSet.Locale = CultureInfo.InvariantCulture
 
         DataGridHead.DataSource = bindingSource1
+        DataGridHead.Visible = True
         DataGridHead.ColumnHeadersDefaultCellStyle.Font = Font8
         DataGridHead.DefaultCellStyle.Font = Font8
         DataGridHead.ColumnHeadersDefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter

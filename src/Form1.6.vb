@@ -160,6 +160,7 @@ Partial Public Class Form1
                 With DataGridHead
                     .DataSource = dsKD
                     .DataMember = "Kolo"
+                    .Visible = True
                 End With
             Catch ex As Exception
                 MsgBox("Error KD 113 - " & ex.Message)
@@ -193,6 +194,7 @@ Partial Public Class Form1
                 With DataGridHead
                     .DataSource = dsKD
                     .DataMember = "Kolo"
+                    .Visible = True
                 End With
             Catch ex As Exception
                 MsgBox("Došlo k chybě SQL! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba KD 114")

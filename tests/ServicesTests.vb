@@ -84,6 +84,8 @@ Public Class ServicesTests
         Check.Contains("<a href = http://www.postaonline.cz/trackandtrace/-/zasilka/DR123456789CZ>", sent(0))
         Check.Contains("To: objednavky@gama.example", sent(1))
         Check.Contains("je na cestě na výdejní místo Zásilkovny", sent(1))
+        Check.Contains("<tr><td>Kniha</td><td>&nbsp; &nbsp;1ks</td>", sent(1))
+        Check.IsTrue(Not sent(1).Contains("Doprava"), "only the invoice's own items")
     End Sub
 
     Public Sub TestAddressTakesAllMail()
