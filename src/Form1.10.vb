@@ -78,6 +78,8 @@ Partial Public Class Form1
                 Adress1 = ""
                 Adress2 = ""
                 Email2 = ""
+                Phone = ""
+                Email = ""
                 City = DataGridHead.Rows(PocetRadky).Cells("Obec2").Value.ToString
                 ZipCodeGEIS = DataGridHead.Rows(PocetRadky).Cells("PSC2").Value.ToString
 
@@ -86,9 +88,8 @@ Partial Public Class Form1
                     CountryCodeGEIS = "CZ"
                 End If
 
-                ' Phone and Email are declared outside the loop and never reset, so a row whose
-                ' RefAD finds no match, or a setting matching none of these values, keeps the
-                ' previous row's number.
+                ' Phone and Email start empty on each row, so a row whose RefAD finds no match,
+                ' or a setting matching none of these values, gets none.
                 If TelefonFromAD.ToString = "true" Then ' telefon z AD
                     Dim RefADtel As String = DataGridHead.Rows(PocetRadky).Cells("RefAD").Value.ToString
                     Dim PocitadloADT As Integer
@@ -241,7 +242,8 @@ Partial Public Class Form1
                     End If
                 End If
 
-                ' Rows that throw before this point get no number.
+                ' Rows that throw before this point get no number, and a refused row gives its
+                ' number back.
                 NumberOf = NumberOf + 1
 
                 'Begin program writing to file
@@ -260,13 +262,14 @@ Partial Public Class Form1
                         ' Field order is number, company, name, street, city, ZIP, phone, price,
                         ' pieces, VsF, e-mail, note, then "SK". Rows at the other branch end with
                         ' two empty fields instead.
-                        writer.WriteLine(NumberOf & "" & ";" & FirmaGEIS & ";" & JmenoGEIS & ";" & UliceGEIS & ";" & City & ";" & ZipCodeGEIS & ";" & Phone & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & Email & ";" & PoznamkaAS2 & ";" & "SK")
+                        writer.WriteLine(NumberOf & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & "SK")
                     Else
                         MsgBox("Byla nalezena označená faktura v jiné měně - pro tuto funkci exportu nemáte zakoupenou licenci. Označujte pouze faktury v CZK, popř. kontaktujte autora programu pro dokoupení potřebné licence.", MsgBoxStyle.Exclamation, "Chyba licence!")
+                        NumberOf = NumberOf - 1
                     End If
 
                 Else
-                    writer.WriteLine(NumberOf & "" & ";" & FirmaGEIS & ";" & JmenoGEIS & ";" & UliceGEIS & ";" & City & ";" & ZipCodeGEIS & ";" & Phone & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & Email & ";" & PoznamkaAS2 & ";" & ";")
+                    writer.WriteLine(NumberOf & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & ";")
                 End If
 
             Catch ex As Exception
@@ -279,10 +282,8 @@ Partial Public Class Form1
 
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(cestaGEIS))
 
-        ' After the loop PocetRadky equals DataGridHead.Rows.Count, because a For counter ends one
-        ' past its upper bound, so this total counts every grid row, including ones that failed or
-        ' were not written.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GEIS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetRadky & "ks", MsgBoxStyle.Information, "Informace")
+        ' NumberOf counts the rows written, so rows that failed or were refused are left out.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GEIS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & NumberOf & "ks", MsgBoxStyle.Information, "Informace")
 
     End Sub
 

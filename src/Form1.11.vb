@@ -55,12 +55,13 @@ Partial Public Class Form1
         Dim VarSym As String
         Dim VyzvPobocka As String
         Dim Dobírka As String
-        Dim CmCelkem As Integer
+        Dim CmCelkem As Decimal
         Dim Menamista As String
         Dim StatMistoDoruceni As String
         Dim Poznamka1 As String
         Dim strAKCE As String
         Dim iRadek As Integer
+        Dim PocetZapsanych As Integer = 0
 
 #Region "Cyklus pro definice promennych"
 
@@ -68,14 +69,14 @@ Partial Public Class Form1
         ' header.
         For iRadek = 0 To DataGridHead.Rows.Count - 1
 
-            ' The variables are declared outside the loop, so a row whose inner step fails or
-            ' matches no branch keeps the previous row's value for that field (Telefon, Email,
-            ' strAKCE, Menamista and others).
+            ' The variables are declared outside the loop. Telefon, Email and strAKCE start empty
+            ' on each row, and a row whose contact or amount step fails is left out.
             Try
                 '************************* Příprava promenných ****************************
                 Jmeno = DataGridHead.Rows(iRadek).Cells("Jmeno2").Value.ToString
                 Try
-                    Jmeno2 = Jmeno.Split(" ")
+                    ' The added space gives a one-word name an empty surname instead of no second part.
+                    Jmeno2 = (Jmeno & " ").Split(" ")
                 Catch ex As Exception
                     MsgBox("Chyba 881 " & ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
                 End Try
@@ -91,6 +92,8 @@ Partial Public Class Form1
                     Ulice1 = ""
                     Ulice2 = ""
                     Heslo2 = ""
+                    Telefon = ""
+                    Email = ""
                     Obec = DataGridHead.Rows(iRadek).Cells("Obec2").Value.ToString
                     PSC = DataGridHead.Rows(iRadek).Cells("PSC2").Value.ToString
                     Pozn = DataGridHead.Rows(iRadek).Cells("Pozn").Value.ToString
@@ -103,8 +106,7 @@ Partial Public Class Form1
                         For r = 0 To DataGridViewAD.Rows.Count - 1
                             If DataGridViewAD.Rows(r).Cells("ID").Value = RefAD Then
                                 Telefon = DataGridViewAD.Rows(r).Cells("Tel").Value.ToString
-                                ' The first matching ID wins. If no ID matches, Telefon keeps its
-                                ' previous value.
+                                ' The first matching ID wins. If no ID matches, Telefon stays empty.
                                 Exit For
                             End If
                         Next
@@ -172,6 +174,7 @@ Partial Public Class Form1
 
                 Catch ex As Exception
                     MsgBox("Chyba 882 " & ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
+                    Continue For
                 End Try
 
                 Try
@@ -250,10 +253,12 @@ Partial Public Class Form1
                     ' Unlike the other steps, a failure here ends the whole export, and the
                     ' summary message is not shown.
                     MsgBox("Chyba -  export byl přerušen. U zásilky patrně chybí zadání pobočky vyzvednutí. VS= " & VarSym.ToString)
+                    objWriter.Close()
                     Exit Sub
                 End Try
 
                 '****************************** Pobocka vyzvednuti / Pobocka vraceni *********************
+                strAKCE = ""
                 Try
                     If ICO = "27085431" Then
 
@@ -282,8 +287,7 @@ Partial Public Class Form1
                             ' Only rows with RelForUh "4" carry an amount in the dobírka column.
                             ' All other rows get 0.
                             If RelForUh = "4" Then
-                                ' CmCelkem is an Integer, so an amount with decimals is rounded to
-                                ' whole units, and halves go to the even number (12.5 becomes 12).
+                                ' CmCelkem is a Decimal, so a foreign amount keeps its cents.
                                 CmCelkem = DataGridHead.Rows(iRadek).Cells("CmCelkem").Value
                                 Dobírka = ""
                             Else
@@ -293,16 +297,16 @@ Partial Public Class Form1
                             StatMistoDoruceni = "SVK"
                             Menamista = "eur"
                         Else
-                            ' This message does not skip the row. It is still written with the
-                            ' amount, currency and country left from the previous row.
+                            ' The row is left out of the file.
                             MsgBox("Nalezena faktura v cizí měně - export nelze provést. Označte pouze faktury v CZK. Pro případné rozšíření licence kontaktujte autora programu.", MsgBoxStyle.Exclamation, "Chyba v označených dokladech")
+                            Continue For
                         End If
 
 
                     Else
                         RelForUh = DataGridHead.Rows(iRadek).Cells("RelForUh").Value.ToString
                         If RelForUh = "4" Then
-                            CmCelkem = DataGridHead.Rows(iRadek).Cells("KcCelkem").Value
+                            CmCelkem = CInt(DataGridHead.Rows(iRadek).Cells("KcCelkem").Value)
                             Dobírka = ""
                         Else
                             CmCelkem = 0
@@ -315,13 +319,15 @@ Partial Public Class Form1
 
                 Catch ex As Exception
                     MsgBox("Chyba 884 " & ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
+                    Continue For
                 End Try
 
                 '************************* Zápis do CSV ****************************
-                objWriter.WriteLine(CisloObjednávky & ";" & Jmeno2(0) & ";" & Jmeno2(1) & ";" & Email & ";" & Telefon & ";" & "1" & ";" & _
-                                    CmCelkem & ";" & "" & ";" & VyzvPobocka & ";" & Cena & ";" & VarSym & ";" & Pozn & ";" & "" & ";" & "" & ";" & _
-                                    "1" & ";" & Firma & ";" & Ulice & ";" & Obec & ";" & PSC & ";" & Dobírka & ";" & Poznamka1 & ";" & Menamista & ";" & _
+                objWriter.WriteLine(CisloObjednávky & ";" & CsvPole(Jmeno2(0)) & ";" & CsvPole(Jmeno2(1)) & ";" & CsvPole(Email) & ";" & CsvPole(Telefon) & ";" & "1" & ";" & _
+                                    CmCelkem & ";" & "" & ";" & VyzvPobocka & ";" & Cena & ";" & VarSym & ";" & CsvPole(Pozn) & ";" & "" & ";" & "" & ";" & _
+                                    "1" & ";" & CsvPole(Firma) & ";" & CsvPole(Ulice) & ";" & CsvPole(Obec) & ";" & PSC & ";" & Dobírka & ";" & CsvPole(Poznamka1) & ";" & Menamista & ";" & _
                                     StatMistoDoruceni & ";" & strAKCE)
+                PocetZapsanych = PocetZapsanych + 1
 
 
             Catch ex As Exception
@@ -337,12 +343,10 @@ Partial Public Class Form1
         objWriter.Close()
 
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(Soubor))
-        ' After the For loop ends, iRadek is one past the last index, so it equals
-        ' DataGridHead.Rows.Count (5 rows give 5 ks). Rows that failed with message 880 are still
-        ' counted.
+        ' Only the rows written are counted, so rows that failed or were left out are not.
         MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & Chr(10) & Chr(10) & _
                Cesta_CSV_VydejniMista.ToString & Chr(10) & Chr(10) & _
-               "Celkový počet zásilek: " & iRadek & "ks", MsgBoxStyle.Information, "Informace")
+               "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
 
 
     End Sub

@@ -31,11 +31,12 @@ Partial Public Class Form1
 
         Dim Telefon, Jmeno, DisJmeno, VS, PobVyzvednuti, Firma, Ulice As String
         Dim RadPrev As String
+        Dim PocetZapsanych As Integer = 0
         Dim Mesto, PSC As String
         Dim RelaceAS As String
         Dim PLATITEL As String
         Dim CENA_CELKEM, MENA As String
-        Dim DobirkaCastka, i2 As Integer
+        Dim DobirkaCastka As Decimal, i2 As Integer
 
         For i2 = 0 To DataGridHead.Rows.Count - 1
             ' Each order row has its own Try, so a failing row is reported and the loop goes on to
@@ -47,10 +48,9 @@ Partial Public Class Form1
                 Dim JmenoPrijmeni As String()
                 Try
                     ' Splitting on single spaces: "A B C" gives three tokens and only the first
-                    ' two are written. A name with no space gives one token, so JmenoPrijmeni(1)
-                    ' throws when the line is written and the whole row is left out under "Chyba
-                    ' 880".
-                    JmenoPrijmeni = RadPrev.Split(" ")
+                    ' two are written. The added space gives a name with no space an empty second
+                    ' token.
+                    JmenoPrijmeni = (RadPrev & " ").Split(" ")
                 Catch ex As Exception
                     MsgBox("Chyba 881 " + ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
                 End Try
@@ -64,6 +64,8 @@ Partial Public Class Form1
                     Jmeno = ""
                     DisJmeno = ""
                     PobVyzvednuti = ""
+                    Telefon = ""
+                    Email = ""
                     Mesto = DataGridHead.Rows(i2).Cells("Obec2").Value.ToString 'mesto
                     PSC = DataGridHead.Rows(i2).Cells("PSC2").Value.ToString 'psc
                     Pozn2 = DataGridHead.Rows(i2).Cells("Pozn").Value.ToString 'poznamka
@@ -98,9 +100,10 @@ Partial Public Class Form1
                         If Strings.Left(Telefon, 3) = "420" Then Telefon = Strings.Right(Telefon, 9)
                         If Strings.Left(Telefon, 4) = "+420" Then Telefon = Strings.Right(Telefon, 9)
                     End If
-                    ' The prefix is added even when TelefonEditFormat is off or Telefon is empty,
-                    ' so an empty number is written as just "+420".
-                    Telefon = "+420" + Telefon
+                    ' The prefix is added to a number that has none, also when TelefonEditFormat is
+                    ' off. An empty number stays empty.
+                    If Strings.Left(Telefon, 3) = "420" Then Telefon = "+" + Telefon
+                    If Telefon <> "" And Strings.Left(Telefon, 1) <> "+" Then Telefon = "+420" + Telefon
                     '#############################
                     If EmailFromAD.ToString = "true" Then
                         Dim sid_ad As String = DataGridHead.Rows(i2).Cells("RefAD").Value.ToString
@@ -119,6 +122,7 @@ Partial Public Class Form1
 
                 Catch ex As Exception
                     MsgBox("Chyba 882 " + ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
+                    Continue For
                 End Try
 
                 '###########################################################################################################################
@@ -207,14 +211,13 @@ Partial Public Class Form1
 
                 Try
                     ' A non-zero CmCelkem marks a foreign-currency document. Only the ICO below
-                    ' has handling for it, as EUR.
+                    ' has handling for it, as EUR; for any other the row is left out.
                     If DataGridHead.Rows(i2).Cells("CmCelkem").Value <> "0" Then
                         If ICO = "27085431" Then
                             If RelaceAS = "4" Then 'pouze faktury
-                                ' CInt rounds to a whole number, with halves going to even: 1234.5
-                                ' gives 1234 and 1235.5 gives 1236. A non-numeric cell throws and
-                                ' is reported as "Chyba 884".
-                                DobirkaCastka = CInt(DataGridHead.Rows(i2).Cells("CmCelkem").Value) 'cizi mena celkem
+                                ' DobirkaCastka is a Decimal, so the foreign amount keeps its cents. A
+                                ' non-numeric cell throws and is reported as "Chyba 884".
+                                DobirkaCastka = CDec(DataGridHead.Rows(i2).Cells("CmCelkem").Value) 'cizi mena celkem
                                 Poznamka = ""
                             Else
                                 DobirkaCastka = 0
@@ -224,6 +227,7 @@ Partial Public Class Form1
                             MENA = "EUR"
                         Else
                             MsgBox("Nalezena faktura v cizí měně - export nelze provést. Označte pouze faktury v CZK. Pro případné rozšíření licence kontaktujte autora programu.", MsgBoxStyle.Exclamation, "Chyba v označených dokladech")
+                            Continue For
                         End If
                     Else 'pokud je v CZK vsechno standartne
                         RelaceAS = DataGridHead.Rows(i2).Cells("RelForUh").Value.ToString
@@ -241,14 +245,16 @@ Partial Public Class Form1
 
                 Catch ex As Exception
                     MsgBox("Chyba 884 " + ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
+                    Continue For
                 End Try
 
-                ' Fields are written unquoted in this fixed order: an empty first field, VS, the
-                ' first two name tokens, Firma, Email, Telefon, the cash-on-delivery amount,
-                ' currency, total price, Dobirka (always empty here), pickup branch, sending shop,
-                ' two empty fields, street, an empty field, city, postcode and a trailing
-                ' separator. A ";" inside any value shifts every later field.
-                objWriter.WriteLine(";" + VS + ";" + JmenoPrijmeni(0).ToString + ";" + JmenoPrijmeni(1).ToString + ";" + Firma + ";" + Email + ";" + Telefon + ";" + CStr(DobirkaCastka) + ";" + MENA + ";" + CENA_CELKEM + ";" + Dobirka + ";" + RefOdkazDoObchodu + ";" + OdkazNaEshop + ";" + ";" + ";" + Ulice + ";" + ";" + Mesto + ";" + PSC + ";")
+                ' Fields are written in this fixed order: an empty first field, VS, the first two
+                ' name tokens, Firma, Email, Telefon, the cash-on-delivery amount, currency, total
+                ' price, Dobirka (always empty here), pickup branch, sending shop, two empty
+                ' fields, street, an empty field, city, postcode and a trailing separator. Text
+                ' holding a ";" is quoted.
+                objWriter.WriteLine(";" + VS + ";" + CsvPole(JmenoPrijmeni(0).ToString) + ";" + CsvPole(JmenoPrijmeni(1).ToString) + ";" + CsvPole(Firma) + ";" + CsvPole(Email) + ";" + CsvPole(Telefon) + ";" + CStr(DobirkaCastka) + ";" + MENA + ";" + CENA_CELKEM + ";" + Dobirka + ";" + RefOdkazDoObchodu + ";" + OdkazNaEshop + ";" + ";" + ";" + CsvPole(Ulice) + ";" + ";" + CsvPole(Mesto) + ";" + PSC + ";")
+                PocetZapsanych = PocetZapsanych + 1
 
             Catch ex As Exception
                 MsgBox("Chyba 880 " + ex.ToString)
@@ -257,9 +263,8 @@ Partial Public Class Form1
         objWriter.Close()
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(csv_file))
 
-        ' After the For loop i2 equals Rows.Count. For example, 3 grid rows give 3, so the count
-        ' also includes rows skipped under "Chyba 880".
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_VydejniMista.ToString & vbLf & vbLf & "Celkový počet zásilek: " & i2 & "ks", MsgBoxStyle.Information, "Informace")
+        ' Only the rows written are counted, so rows skipped under "Chyba 880" are not.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_VydejniMista.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
     End Sub
     ''' <summary>
     ''' Loads a semicolon-separated file into DataGridCsvImport and shows only the columns of this

@@ -10,6 +10,15 @@ Imports System.Windows
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' A text field of the carrier CSV files: one that holds the separator, a quote or a line
+    ''' break is put in quotes, its quotes doubled, as the imports' TextFieldParser reads it.
+    ''' </summary>
+    Private Function CsvPole(ByVal Hodnota As String) As String
+        If Not Hodnota Like "*[;""" & vbCr & vbLf & "]*" Then Return Hodnota
+        Return """" & Hodnota.Replace("""", """""") & """"
+    End Function
+
     Private Sub BtnPodaniOnlineExport_Click(sender As Object, e As EventArgs) Handles BtnPodaniOnlineExport.Click
 
 
@@ -61,6 +70,7 @@ Partial Public Class Form1
         Dim Master As Integer
         Dim cislo_zasilky As String
         Dim i As Integer
+        Dim PocetZapsanych As Integer = 0
 
         Try
             ' False overwrites any existing export.csv rather than appending to it.
@@ -214,13 +224,14 @@ Partial Public Class Form1
                     Tel = Tel.Replace(" ", "")
                     If Strings.Left(Tel, 3) = "420" Then Tel = Strings.Right(Tel, 9)
                     If Strings.Left(Tel, 4) = "+420" Then Tel = Strings.Right(Tel, 9)
-                    ' The "420" mode normalises the number the same way and then always prefixes
-                    ' "+420", even when Tel is empty.
-                    Tel = "+420" & Tel
+                    ' The "420" mode normalises the number the same way and then prefixes "+420",
+                    ' unless Tel is empty.
+                    If Tel <> "" Then Tel = "+420" & Tel
                 End If
 
                 ' The cash-on-delivery limit depends on the carrier code: 30000 for BO, DR, NP and
-                ' NB, 500 for BB, and 0 for BA, R, RD and RR.
+                ' NB, 500 for BB, and 0 for BA, R, RD, RR and any other code.
+                Cod = "0"
                 If dopravce = "BO" Or dopravce = "DR" Or dopravce = "NP" Or dopravce = "NB" Then
                     Cod = "30000"
                 End If
@@ -295,6 +306,8 @@ Partial Public Class Form1
                     End If
                 End If
 
+                Firma_text = ""
+                Firma_text2 = ""
                 If dopravce = "BO" Or dopravce = "DR" Or dopravce = "NP" Or dopravce = "NB" Then
                     If DeliveryFirm.ToString = "firma" Then
                         Firma_text = DataGridHead.Rows(i).Cells("Firma2").Value.ToString
@@ -357,7 +370,7 @@ Partial Public Class Form1
 
                 If ICO = "24294195" Then
                     If dopravce = "DR" Then
-                        RelForUh1 = RelForUh1 & "+1A"
+                        RelForUh1 = RelForUh1 & If(RelForUh1 = "", "", "+") & "1A"
                     End If
 
                 End If
@@ -367,14 +380,14 @@ Partial Public Class Form1
                     VPrPref = DataGridHead.Rows(i).Cells("VPrPrefCas").Value.ToString
                     If dopravce = "DR" Then
                         If VPrPref = "A" Then
-                            RelForUh1 = RelForUh1 & "+1A"
+                            RelForUh1 = RelForUh1 & If(RelForUh1 = "", "", "+") & "1A"
                         ElseIf VPrPref = "B" Then
-                            RelForUh1 = RelForUh1 & "+1B"
+                            RelForUh1 = RelForUh1 & If(RelForUh1 = "", "", "+") & "1B"
                         End If
                     End If
                 End If
 
-                ' "P" is written when firm text is present, "F" otherwise.
+                ' "P" is written when this row has firm text, "F" otherwise.
                 If Firma_text <> "" Or Firma_text2 <> "" Then
                     Firma_text3 = "P"
                 Else
@@ -436,12 +449,12 @@ Partial Public Class Form1
                 If ICO = 25793390 Or ICO = 24753700 Then
                     cislo_zasilky = DataGridHead.Rows(i).Cells("CisloObj").Value.ToString
                     ' This row has the same 20 semicolon-separated fields as the other branch,
-                    ' plus a 21st field with the order number. Values are written unquoted, so
-                    ' field order and count must match what the import expects.
-                    soubor.WriteLine(dopravce & ";" & firma & ";" & jmeno & ";" & ulice & ";" & ulice1 & ";" & ulice2 & ";" & obec & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & Tel & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & Email & ";" & Firma_text3 & ";" & Pozn & ";" & cislo_zasilky)
+                    ' plus a 21st field with the order number. Text holding a ";" is quoted.
+                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn) & ";" & cislo_zasilky)
                 Else
-                    soubor.WriteLine(dopravce & ";" & firma & ";" & jmeno & ";" & ulice & ";" & ulice1 & ";" & ulice2 & ";" & obec & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & Tel & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & Email & ";" & Firma_text3 & ";" & Pozn)
+                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn))
                 End If
+                PocetZapsanych = PocetZapsanych + 1
 
 
             Catch ex As Exception
@@ -459,9 +472,8 @@ Partial Public Class Form1
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(Cesta_export))
 
         ToolStripProgressBar1.PerformStep()
-        ' After the For loop, i equals the grid's row count, so three rows report "3ks". Rows that
-        ' failed and were skipped are counted too.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV.ToString & vbLf & vbLf & "Celkový počet zásilek: " & i & "ks", MsgBoxStyle.Information, "Informace")
+        ' Rows that failed and were skipped are not counted.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
     End Sub
 
 End Class

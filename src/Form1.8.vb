@@ -63,6 +63,7 @@ Partial Public Class Form1
         ' Assigning "0" to an Integer, and the later Object comparisons such as Value <> "0" and
         ' Value = 172, compile only with Option Strict Off and are resolved at run time.
         Dim j As Integer = "0"
+        Dim PocetZapsanych As Integer = 0
 
         Dim mob_slovensko As String
 
@@ -91,16 +92,17 @@ Partial Public Class Form1
                 mesto = DataGridHead.Rows(j).Cells("Obec2").Value.ToString
                 PSCOdes = DataGridHead.Rows(j).Cells("PSC2").Value.ToString
                 kod_zeme = "CZ"
+                Telefon = ""
+                Email = ""
 
                 ' TelefonFromAD picks the phone source. "true" looks it up in DataGridViewAD by
                 ' RefAD. "Utvar2" and "Pozn" read those columns. "Tel" prefers Tel2 and falls back
-                ' to Tel. "false" leaves it empty. Any other value keeps the previous row's phone.
+                ' to Tel. "false" or any other value leaves it empty.
                 If TelefonFromAD.ToString = "true" Then
                     refERP_ad = DataGridHead.Rows(j).Cells("RefAD").Value.ToString
                     For t As Integer = 0 To DataGridViewAD.Rows.Count - 1
                         ' ID and RefAD are compared late-bound. If no AD row matches, Telefon
-                        ' keeps the previous document's value, because it is declared outside the
-                        ' row loop.
+                        ' stays empty.
                         If DataGridViewAD.Rows(t).Cells("ID").Value = refERP_ad Then
                             Telefon = DataGridViewAD.Rows(t).Cells("Tel").Value.ToString
                             Exit For
@@ -241,9 +243,9 @@ Partial Public Class Form1
                     End If
 
                     ' Only under this ICO is the country taken from RefZeme2. A code not listed
-                    ' keeps the previous row's value, or empty on the first row. Every other ICO
-                    ' always gets "SK".
+                    ' leaves it empty. Every other ICO always gets "SK".
                     If ICO = "02617862" Then
+                        ZkratkaRefFirmy = ""
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 172 Then 'Rakousko
                             ZkratkaRefFirmy = "AT"
                         End If
@@ -324,16 +326,16 @@ Partial Public Class Form1
 
                     ' Foreign row with 12 columns: company, name, street, city, postcode, phone,
                     ' amount, variable symbol, e-mail, note, country, "EUR".
-                    strCsvTitles = firma & ";" &
-                        jmeno & ";" &
-                        adresa1 & ";" &
-                        mesto & ";" &
+                    strCsvTitles = CsvPole(firma) & ";" &
+                        CsvPole(jmeno) & ";" &
+                        CsvPole(adresa1) & ";" &
+                        CsvPole(mesto) & ";" &
                         PSCOdes & ";" &
-                        Telefon & ";" &
+                        CsvPole(Telefon) & ";" &
                         dobirka_at_de & ";" &
                         var_symb & ";" &
-                        Email & ";" &
-                        poznamka_uh & ";" &
+                        CsvPole(Email) & ";" &
+                        CsvPole(poznamka_uh) & ";" &
                         ZkratkaRefFirmy & ";" &
                         "EUR"
                     objWriter.WriteLine(strCsvTitles)
@@ -343,20 +345,21 @@ Partial Public Class Form1
                     ' The domestic row also has 12 columns. The two trailing separators leave
                     ' country and currency empty, so both layouts line up. A non-COD document
                     ' writes 0 as the amount.
-                    strCsvTitles = firma & ";" &
-                        jmeno & ";" &
-                        adresa1 & ";" &
-                        mesto & ";" &
+                    strCsvTitles = CsvPole(firma) & ";" &
+                        CsvPole(jmeno) & ";" &
+                        CsvPole(adresa1) & ";" &
+                        CsvPole(mesto) & ";" &
                         PSCOdes & ";" &
-                        Telefon & ";" &
+                        CsvPole(Telefon) & ";" &
                         dobirka & ";" &
                         var_symb & ";" &
-                        Email & ";" &
-                        poznamka_uh & ";" &
+                        CsvPole(Email) & ";" &
+                        CsvPole(poznamka_uh) & ";" &
                         ";" 'To atd za tim, protoze nepotrebuju parametry
                     objWriter.WriteLine(strCsvTitles)
 
                 End If
+                PocetZapsanych = PocetZapsanych + 1
 
 
 
@@ -380,9 +383,8 @@ Partial Public Class Form1
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(OutFile1))
 
 
-        ' After the For loop j equals DataGridHead.Rows.Count, so 12 selected rows report 12
-        ' pieces, including rows skipped by the Catch.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_PPL.ToString & vbLf & vbLf & "Celkový počet zásilek: " & j & "ks", MsgBoxStyle.Information, "Informace")
+        ' Only the rows written are counted, not those skipped by the Catch.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_PPL.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
 
 
     End Sub
@@ -465,7 +467,7 @@ Partial Public Class Form1
         Dim kod_zeme As String
         Dim Telefon As String
         Dim dobirka_type As String
-        Dim dobirka As Integer
+        Dim dobirka As Decimal
         Dim Email As String
         Dim poznamka As String
         Dim var_symb As String
@@ -476,6 +478,7 @@ Partial Public Class Form1
         Dim refERP_ad As String
 
         Dim j As Integer = "0"
+        Dim PocetZapsanych As Integer = 0
 
         Dim ZkratkaRefFirmy As String
         For j = 0 To DataGridHead.Rows.Count - 1
@@ -494,9 +497,11 @@ Partial Public Class Form1
                 mesto = DataGridHead.Rows(j).Cells("Obec2").Value.ToString
                 PSCOdes = DataGridHead.Rows(j).Cells("PSC2").Value.ToString
                 kod_zeme = "CZ"
+                Telefon = ""
+                Email = ""
 
                 ' A failure reading the phone shows Error 336 but still writes the row, with
-                ' Telefon left from the previous row or empty.
+                ' Telefon empty.
                 Try
                     If TelefonFromAD.ToString = "true" Then
                         refERP_ad = DataGridHead.Rows(j).Cells("RefAD").Value.ToString
@@ -594,8 +599,7 @@ Partial Public Class Form1
 
                     If DataGridHead.Rows(j).Cells("CmCelkem").Value <> "0" Then
                         If rel_for_uh = "4" Then 'dobirka BO,BB
-                            ' Assigning to the Integer rounds half to even, so 125.5 becomes 126
-                            ' and 124.5 becomes 124.
+                            ' dobirka is a Decimal, so the foreign amount keeps its cents.
                             dobirka = DataGridHead.Rows(j).Cells("CmCelkem").Value
                         Else
                             dobirka = 0
@@ -672,7 +676,7 @@ Partial Public Class Form1
                             If DataGridHead.Rows(j).Cells("RefZeme2").Value = 189 Then 'Slovensko
                                 DPD_code_zeme = "SK"
                             End If
-                            currency = "EUR"
+                            If DataGridHead.Rows(j).Cells("CmCelkem").Value <> "0" Then currency = "EUR"
                         End If
                     Catch ex As Exception
                     End Try
@@ -681,23 +685,24 @@ Partial Public Class Form1
                 ' DPD row with 15 columns: name, company, street, city, postcode, country, phone,
                 ' two empty, COD amount, currency, fixed "0", variable symbol, note, e-mail. The
                 ' company is not replaced by the name here.
-                strCsvTitles = jmeno & ";" &        'konečný
-                    firma & ";" &                   'konečný
-                    adresa1 & ";" &                 'konečný
-                    mesto & ";" &                   'konečný
+                strCsvTitles = CsvPole(jmeno) & ";" &        'konečný
+                    CsvPole(firma) & ";" &                   'konečný
+                    CsvPole(adresa1) & ";" &                 'konečný
+                    CsvPole(mesto) & ";" &                   'konečný
                     PSCOdes & ";" &                 'konečný
                     DPD_code_zeme & ";" &           'konečný
-                    Telefon & ";" &                 'konečný
+                    CsvPole(Telefon) & ";" &                 'konečný
                     ";" &
                     ";" &
                     dobirka & ";" &                 'konečný
                     currency & ";" &
                     "0;" &
                     var_symb & ";" &                'konecny
-                    poznamka & ";" &                'konečný
-                    Email                       'konečný
+                    CsvPole(poznamka) & ";" &                'konečný
+                    CsvPole(Email)                       'konečný
 
                 objWriter.WriteLine(strCsvTitles)
+                PocetZapsanych = PocetZapsanych + 1
 
             Catch ex As Exception
                 MsgBox("Error 335  " & ex.ToString)
@@ -709,8 +714,8 @@ Partial Public Class Form1
 
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(OutFile1))
 
-        ' j equals DataGridHead.Rows.Count here, so the count includes rows that failed.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_DPD.ToString & vbLf & vbLf & "Celkový počet zásilek: " & j & "ks", MsgBoxStyle.Information, "Informace")
+        ' Only the rows written are counted, not those that failed.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_DPD.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
 
     End Sub
 

@@ -38,6 +38,7 @@ Partial Public Class Form1
 
 
         Dim radek0 As Integer
+        Dim PocetZapsanych As Integer = 0
         ' Each row has its own Try. A failing row, for example a cell whose Value is Nothing so
         ' ToString throws, shows "Error 335" and is left out of the file, while the remaining rows
         ' are still exported.
@@ -55,6 +56,8 @@ Partial Public Class Form1
                 FullName = ""
                 DOB = ""
                 Obj_jmeno = ""
+                Tel = ""
+                TextEmail = ""
                 Obec2 = DataGridHead.Rows(radek0).Cells("Obec2").Value.ToString
                 PSC2 = DataGridHead.Rows(radek0).Cells("PSC2").Value.ToString
                 Zeme = "CZ"
@@ -63,7 +66,7 @@ Partial Public Class Form1
                 Try
 
                     ' With "true", the phone comes from the first DataGridViewAD row whose ID
-                    ' equals RefAD.
+                    ' equals RefAD, and stays empty when none does.
                     If TelefonFromAD.ToString = "true" Then
                         Dim Nazev_ID = DataGridHead.Rows(radek0).Cells("RefAD").Value.ToString
 
@@ -233,7 +236,8 @@ Partial Public Class Form1
 
                 ' Field order matches the header written before the loop; ";;" leaves the "nic"
                 ' column empty, and VarSym goes into cislo_objednavky.
-                writer_GLS.WriteLine(CenaCm & ";" & Jmeno2 & ";" & Ulice2 & ";" & Obec2 & ";" & PSC2 & ";" & Advice & ";" & Tel & ";" & VarSym & ";;" & TextEmail & ";")
+                writer_GLS.WriteLine(CenaCm & ";" & CsvPole(Jmeno2) & ";" & CsvPole(Ulice2) & ";" & CsvPole(Obec2) & ";" & PSC2 & ";" & Advice & ";" & CsvPole(Tel) & ";" & VarSym & ";;" & CsvPole(TextEmail) & ";")
+                PocetZapsanych = PocetZapsanych + 1
 
 
             Catch ex As Exception
@@ -245,9 +249,8 @@ Partial Public Class Form1
         ' console echo.
         writer_GLS.Close()
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(file_name_GLS))
-        ' After the loop radek0 equals Rows.Count, so the total counts every grid row, including
-        ' rows that failed.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GLS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & radek0 & "ks", MsgBoxStyle.Information, "Informace")
+        ' Only the rows written are counted, not those that failed.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GLS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
     End Sub
 
     Private Sub BtnINTIMEexport_Click(sender As Object, e As EventArgs) Handles BtnINTIMEexport.Click
@@ -268,12 +271,12 @@ Partial Public Class Form1
         Dim VarSym As String
         Dim TextPozn As String
         Dim CharPozn As String
-        ' Assigning a non-numeric cell value to these Integers throws InvalidCastException, which
-        ' the row's Catch reports, and the row is skipped.
+        ' A non-numeric cell value assigned to CenaCm2, or to celkovaCena through CInt, throws
+        ' InvalidCastException, which the row's Catch reports, and the row is skipped.
         Dim CenaCm2 As Integer
 
         Dim shipmentPrice As String = "0"
-        Dim celkovaCena As Integer
+        Dim celkovaCena As Decimal
         '-------------------------------------------------------------------------------------HEAD
         Dim pocetZasilek As Integer = 0
         Dim portPaid As Integer
@@ -290,6 +293,8 @@ Partial Public Class Form1
                 FullName = ""
                 DOB = ""
                 Obj_jmeno = ""
+                Tel = ""
+                TextEmail = ""
                 Obec2 = DataGridHead.Rows(radek0).Cells("Obec2").Value.ToString
                 PSC2 = DataGridHead.Rows(radek0).Cells("PSC2").Value.ToString
                 Zeme = DataGridHead.Rows(radek0).Cells("PSC2").Value.ToString
@@ -344,10 +349,10 @@ Partial Public Class Form1
                 ' both.
                 If RelForUh = "4" Then 'uhrady
                     If Zkratka = "BO" Or Zkratka = "BB" Then
-                        celkovaCena = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
+                        celkovaCena = CInt(DataGridHead.Rows(radek0).Cells("KcCelkem").Value)
                         portPaid = 1
                     Else
-                        celkovaCena = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
+                        celkovaCena = CInt(DataGridHead.Rows(radek0).Cells("KcCelkem").Value)
                         portPaid = 1
                     End If
                 Else 'vratky a ostatni
@@ -403,8 +408,8 @@ Partial Public Class Form1
                     CharPozn = ""
                 End If
 
-                ' Incremented before the currency check, so it also counts rows refused by the
-                ' licence branch.
+                ' Incremented before the currency check; a row refused by the licence branch is
+                ' taken off again.
                 pocetZasilek = pocetZasilek + 1
                 ' A non-zero CmCelkem marks an invoice in another currency. Only ICO 24294195
                 ' writes such a row, with country "SK" and, for payments, the CmCelkem amount. For
@@ -424,17 +429,18 @@ Partial Public Class Form1
 
                         ' Same layout as the CZK line except the country; Tel fills two columns.
                         ' This file gets no header line.
-                        writer_INTIME.WriteLine(Firma2 & ";" & "SK" & ";" & Ulice2 & ";" & Obec2 & ";" & PSC2 & ";;" & Jmeno2 & ";" & TextEmail & ";" & Tel & ";" & Tel & ";1;" & TextPozn & ";" & CharPozn & ";" & CenaCm2 & ";" & celkovaCena & ";" & VarSym)
+                        writer_INTIME.WriteLine(CsvPole(Firma2) & ";" & "SK" & ";" & CsvPole(Ulice2) & ";" & CsvPole(Obec2) & ";" & PSC2 & ";;" & CsvPole(Jmeno2) & ";" & CsvPole(TextEmail) & ";" & CsvPole(Tel) & ";" & CsvPole(Tel) & ";1;" & CsvPole(TextPozn) & ";" & CsvPole(CharPozn) & ";" & CenaCm2 & ";" & celkovaCena & ";" & VarSym)
 
                     Else
 
                         MsgBox("Byla nalezena označená faktura v jiné měně - pro tuto funkci exportu nemáte zakoupenou licenci. Označujte pouze faktury v CZK, popř. kontaktujte autora programu pro dokoupení potřebné licence.", MsgBoxStyle.Exclamation, "Chyba licence!")
+                        pocetZasilek = pocetZasilek - 1
                     End If
 
                 Else
                     '-----------------------------------
                     '-----------------------------------
-                    writer_INTIME.WriteLine(Firma2 & ";" & "CZ" & ";" & Ulice2 & ";" & Obec2 & ";" & PSC2 & ";;" & Jmeno2 & ";" & TextEmail & ";" & Tel & ";" & Tel & ";1;" & TextPozn & ";" & CharPozn & ";" & CenaCm2 & ";" & celkovaCena & ";" & VarSym)
+                    writer_INTIME.WriteLine(CsvPole(Firma2) & ";" & "CZ" & ";" & CsvPole(Ulice2) & ";" & CsvPole(Obec2) & ";" & PSC2 & ";;" & CsvPole(Jmeno2) & ";" & CsvPole(TextEmail) & ";" & CsvPole(Tel) & ";" & CsvPole(Tel) & ";1;" & CsvPole(TextPozn) & ";" & CsvPole(CharPozn) & ";" & CenaCm2 & ";" & celkovaCena & ";" & VarSym)
 
                 End If
             Catch ex As Exception
@@ -447,8 +453,8 @@ Partial Public Class Form1
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(file_name_INTIME))
 
 
-        ' The total is radek0, the grid row count, not pocetZasilek.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_INTIME.ToString & vbLf & vbLf & "Celkový počet zásilek: " & radek0 & "ks", MsgBoxStyle.Information, "Informace")
+        ' The total is pocetZasilek, the rows written.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_INTIME.ToString & vbLf & vbLf & "Celkový počet zásilek: " & pocetZasilek & "ks", MsgBoxStyle.Information, "Informace")
 
     End Sub
 End Class

@@ -2,10 +2,14 @@ Imports System.IO
 
 ''' <summary>Jobs 10, 12, 13: carrier files written from the export grid, read into the import grid and saved.</summary>
 Public Class ExportImportTests
-    ''' <summary>Runs an export on the demo rows and returns the lines of the file it wrote.</summary>
-    Private Function Export(handler As String, fileName As String) As String()
+    ''' <summary>
+    ''' Runs an export on the demo rows, first changed by prepare where given, and returns the
+    ''' lines of the file it wrote.
+    ''' </summary>
+    Private Function Export(handler As String, fileName As String, Optional prepare As Action(Of Form1) = Nothing) As String()
         Dim form = UI.Start()
         UI.Click(form, "BtnLoadDataExport_Click")
+        If prepare IsNot Nothing Then prepare(form)
         Dim path = IO.Path.Combine("export", fileName)
         File.Delete(path)
         UI.Click(form, handler)
@@ -18,6 +22,41 @@ Public Class ExportImportTests
         Check.Equal("DR;Alfa s.r.o.;Jan Novák;Dlouhá 12;;;Praha;;11000;CZ;777123456;30000;1500;0.8;41+45+40;2026001;2026001;jan.novak@example.com;P;", lines(0))
         Check.Equal("DR;;Petra Svobodová;Krátká 3;;;Brno;;60200;CZ;603111222;30000;0;0;34;2026002;;;F;", lines(1))
         Check.Contains("Celkový počet zásilek: 4ks", Dialogs.All)
+    End Sub
+
+    Public Sub PodaniOnlineExportTakesEachRowsOwnCarrierFirmAndPhone()
+        ' The carrier code comes from Pozn2: a BA row after a DR row with a firm, and a phone
+        ' prefixed with +420 where there is one.
+        Dim lines = Export("BtnPodaniOnlineExport_Click", "export.csv",
+            Sub(form)
+                UI.Setting(form, "MultiZasilkyPole", "Pozn2")
+                UI.Setting(form, "TelefonEditFormat", "420")
+                form.DataGridHead.Rows(1).Cells("Pozn2").Value = "BA"
+            End Sub)
+        Check.Equal("DR;Alfa s.r.o.;Jan Novák;Dlouhá 12;;;Praha;;11000;CZ;+420777123456;30000;1500;0.8;41+45+40;2026001;2026001;jan.novak@example.com;P;", lines(0))
+        Check.Equal("BA;;Petra Svobodová;Krátká 3;;;Brno;;60200;CZ;+420603111222;0;0;0;34;2026002;;;F;", lines(1))
+        Check.Equal("DR;Beta a.s.;Karel Dvořák;Nádražní 5;;;Ostrava;;70200;CZ;;30000;2500;2.5;41+40;2026003;2026003;;P;", lines(2))
+    End Sub
+
+    Public Sub ExportsKeepRowWithoutAddressBookEntryAndItsTextApart()
+        ' Row 2026002 has no address-book entry, a one-word name and a ";" in its street: it gets
+        ' no phone or e-mail of the row before, its own line, and its street in quotes.
+        Dim prepare As Action(Of Form1) =
+            Sub(form)
+                Dim row = form.DataGridHead.Rows(1)
+                row.Cells("RefAD").Value = 99
+                row.Cells("Jmeno2").Value = "Petra"
+                row.Cells("Ulice2").Value = "Krátká 3; byt 5"
+            End Sub
+        For Each run As String In {"BtnPodaniOnlineExport_Click export.csv", "BtnPPLexport_Click ppl_export.csv", "BtnDPDexport_Click DPD_export.csv",
+                            "BtnGLSexport_Click GLS_export.csv", "BtnINTIMEexport_Click Intime_export.csv", "BtnGEISexport_Click GEIS_export.csv",
+                            "BtnUlozenkaExport_Click Ulozenka_export.csv", "BtnZasilkovnaExport_Click zasilkovna_export.csv"}
+            Dim parts = run.Split(" "c)
+            Dim line = Export(parts(0), parts(1), prepare).SingleOrDefault(Function(l) l.Contains("2026002"))
+            Check.IsTrue(line IsNot Nothing, parts(1) & " has no line for 2026002: " & Dialogs.All)
+            Check.IsTrue(Not line.Contains("777") AndAlso Not line.Contains("jan.novak"), parts(1) & " takes the row before's contacts: " & line)
+            Check.Contains("""Krátká 3; byt 5""", line)
+        Next
     End Sub
 
     Public Sub PplExportRefusesForeignCurrencyWithoutLicenceKey()
@@ -48,6 +87,7 @@ Public Class ExportImportTests
         Check.Equal(3, lines.Length)
         Check.Equal("Alfa s.r.o.;CZ;Dlouhá 12;Praha;11000;;Jan Novák;jan.novak@example.com;777123456;777123456;1;0.8;;1500;1500;2026001", lines(0))
         Check.Contains("Chyba licence!", Dialogs.All)
+        Check.Contains("Celkový počet zásilek: 3ks", Dialogs.All)
     End Sub
 
     Public Sub GeisExportNumbersRows()
@@ -55,20 +95,24 @@ Public Class ExportImportTests
         Check.Equal(3, lines.Length)
         Check.Equal("1;Alfa s.r.o.;Jan Novák;Dlouhá 12;Praha;11000;777123456;1500;1;2026001;jan.novak@example.com;;;", lines(0))
         Check.Contains("Chyba licence!", Dialogs.All)
+        Check.Contains("Celkový počet zásilek: 3ks", Dialogs.All)
     End Sub
 
-    Public Sub UlozenkaExportSplitsNames()
+    Public Sub UlozenkaExportSplitsNamesAndLeavesOutForeignCurrencyRow()
         Dim lines = Export("BtnUlozenkaExport_Click", "Ulozenka_export.csv")
-        Check.Equal(5, lines.Length)
+        Check.Equal(4, lines.Length)
         Check.Equal("OBJ1001;Jan;Novák;jan.novak@example.com;777123456;1;1500;;;;2026001;0.8;;;1;Alfa s.r.o.;Dlouhá 12;Praha;11000;;DR;czk;;", lines(1))
+        Check.IsTrue(Not lines.Any(Function(l) l.Contains("2026004")), "foreign currency row left out")
         Check.Contains("Nalezena faktura v cizí měně", Dialogs.All)
+        Check.Contains("Celkový počet zásilek: 3ks", Dialogs.All)
     End Sub
 
     Public Sub ZasilkovnaExportWritesVersionAndPrefixedPhones()
         Dim lines = Export("BtnZasilkovnaExport_Click", "zasilkovna_export.csv")
         Check.Equal("verze 4", lines(0))
-        Check.Equal(6, lines.Length)
+        Check.Equal(5, lines.Length)
         Check.Equal(";2026001;Jan;Novák;Alfa s.r.o.;jan.novak@example.com;+420777123456;1500;CZK;1500;;;;;;Dlouhá 12;;Praha;11000;", lines(2))
+        Check.IsTrue(Not lines.Any(Function(l) l.Contains("2026004")), "foreign currency row left out")
     End Sub
 
     Public Sub ToptransExportWritesItsSample()
