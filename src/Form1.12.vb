@@ -395,6 +395,7 @@ Partial Public Class Form1
             MsgBox("Došlo k chybě! " + ex.ToString, MsgBoxStyle.Exclamation, "Chyba!")
 
             DataGridCsvImport.Visible = True
+            Me.Cursor = Cursors.Arrow
             Exit Sub
         End Try
 
@@ -412,12 +413,11 @@ Partial Public Class Form1
     ''' Same loading as the other import, with a different column layout and no captions.
     ''' </summary>
     Private Sub BtnPPLimport_Click(sender As Object, e As EventArgs) Handles BtnPPLimport.Click
-        ' The Catch of this Try is empty. Whatever fails inside, the lines after it still run and
-        ' enable saving with ImportSaveID "PPL".
+        ' Cancelling, or a file that cannot be read, ends the import and leaves saving as it was.
         Try
             OpenFileDialog1.Filter = "CSV soubory|*.csv"
             OpenFileDialog1.Title = "Zvolte CSV soubor pro import"
-            OpenFileDialog1.ShowDialog()
+            If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             Dim Filepath As String = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
             Dim FilePath2 As String = OpenFileDialog1.FileName
@@ -453,9 +453,9 @@ Partial Public Class Form1
                             Next
                         End If
                         TextLineNewRow = TextFileTable.NewRow 'Create the new row
-                        ' The column count comes from the first line. A shorter later line throws
-                        ' past this loop to the outer Catch, so the grid is not rebound.
-                        For TextLineColumnCounter = 0 To TextLineColumnUBound
+                        ' The column count comes from the first line. A shorter later line leaves
+                        ' its missing columns empty.
+                        For TextLineColumnCounter = 0 To Math.Min(TextLineColumnUBound, TextLine.GetUpperBound(0))
                             'Use textline Array to fill the text in the columns, the column name is used to identify the correct position in the collumn set and insert text
                             TextLineNewRow("Column" & TextLineColumnCounter) = TextLine(TextLineColumnCounter).ToString
                         Next
@@ -505,6 +505,8 @@ Partial Public Class Form1
             End Try
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Arrow
+            Exit Sub
         End Try
         ' Headers stay hidden here, since this layout sets no captions, unlike the other import.
         DataGridCsvImport.ColumnHeadersVisible = False

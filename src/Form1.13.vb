@@ -12,7 +12,7 @@ Partial Public Class Form1
 
 
     Private Sub BtnUlozenkaImport_Click(sender As Object, e As EventArgs) Handles BtnUlozenkaImport.Click
-        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim sDirectory As String = Path.GetDirectoryName(OpenFileDialog1.FileName)
         Dim sFileName As String = OpenFileDialog1.FileName
         Me.Cursor = Cursors.WaitCursor()
@@ -53,9 +53,10 @@ Partial Public Class Form1
                             table.Columns.Add(column)
                         Next
                     End If
-                    ' Add a row based on the current row we just read
+                    ' Add a row based on the current row we just read; a shorter line leaves its
+                    ' missing columns empty
                     row = table.NewRow
-                    For i = 0 To colCount
+                    For i = 0 To Math.Min(colCount, currentRow.GetUpperBound(0))
                         row("Column" & i) = currentRow(i).ToString()
                     Next
                     table.Rows.Add(row)
@@ -94,6 +95,7 @@ Partial Public Class Form1
         Catch ex As Exception
             MsgBox("Došlo k chybě! " & ex.ToString, MsgBoxStyle.Exclamation, "Chyba!")
             DataGridCsvImport.Visible = True
+            Me.Cursor = Cursors.Arrow()
             Exit Sub
         End Try
         DataGridCsvImport.ColumnHeadersVisible = False
@@ -105,7 +107,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub BtnZasilkovnaImport_Click(sender As Object, e As EventArgs) Handles BtnZasilkovnaImport.Click
-        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim sDirectory As String = Path.GetDirectoryName(OpenFileDialog1.FileName)
         Dim sFileName As String = OpenFileDialog1.FileName
         Me.Cursor = Cursors.WaitCursor
@@ -146,9 +148,10 @@ Partial Public Class Form1
                             table.Columns.Add(column)
                         Next
                     End If
-                    ' Add a row based on the current row we just read
+                    ' Add a row based on the current row we just read; a shorter line leaves its
+                    ' missing columns empty
                     row = table.NewRow
-                    For i = 0 To colCount
+                    For i = 0 To Math.Min(colCount, currentRow.GetUpperBound(0))
                         row("Column" & i) = currentRow(i).ToString()
                     Next
                     table.Rows.Add(row)
@@ -187,6 +190,7 @@ Partial Public Class Form1
         Catch ex As Exception
             MsgBox("Došlo k chybě! " & ex.ToString, MsgBoxStyle.Exclamation, "Chyba!")
             DataGridCsvImport.Visible = True
+            Me.Cursor = Cursors.Arrow()
             Exit Sub
         End Try
         DataGridCsvImport.ColumnHeadersVisible = False
@@ -237,7 +241,7 @@ Partial Public Class Form1
             End If
         End If
         ToolStripProgressBar1.Minimum = 1
-        ToolStripProgressBar1.Maximum = DataGridCsvImport.Rows.Count
+        ToolStripProgressBar1.Maximum = Math.Max(DataGridCsvImport.Rows.Count, 1)
         ToolStripProgressBar1.Value = 1
         ToolStripProgressBar1.Step = 1
         ToolStripProgressBar1.Step = DataGridCsvImport.Rows.Count
@@ -249,6 +253,7 @@ Partial Public Class Form1
                     CisloZasilky = row.Cells(SetKl).Value.ToString
                 Catch Ex As Exception
                     MsgBox("Chyba 1A " & Ex.ToString, MsgBoxStyle.Exclamation)
+                    VarSym = ""
                 End Try
                 Try
                     If VarSym <> "" Then
@@ -291,6 +296,7 @@ Partial Public Class Form1
             If Type.ToString = "TURC" Then dataAdapter.Update(DT) Else If Type.ToString = "U1FMRTE=" Then dataAdapterSQL.Update(DT)
         Catch Ex As Exception
             MsgBox("Chyba 2 " & Ex.ToString, MsgBoxStyle.Exclamation)
+            Exit Sub
         End Try
         MsgBox("Počet úspěšně zapsaných čísel zásilek: " & Zapis.ToString, MsgBoxStyle.Information, "Výsledek importu")
         BtnSaveImport.Enabled = False

@@ -132,6 +132,40 @@ Public Class ExportImportTests
         Return form
     End Function
 
+    Public Sub CancelledImportsLeaveSavingOff()
+        For Each button As String In {"BtnPPLimport_Click", "BtnUlozenkaImport_Click", "BtnZasilkovnaImport_Click"}
+            Dim form = UI.Start()
+            UI.Click(form, "BtnLoadDataImport_Click")
+            Dim cancel = CType(GetType(FileDialog).GetField("cancelButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form.OpenFileDialog1), Button)
+            Dialogs.Handler = Function(f)
+                                  f.BeginInvoke(Sub() cancel.PerformClick())
+                                  Return True
+                              End Function
+            UI.Click(form, button)
+            Check.IsTrue(Not form.BtnSaveImport.Enabled AndAlso form.Cursor IsNot Cursors.WaitCursor, button)
+        Next
+    End Sub
+
+    Public Sub ImportOfShortLinesEndsWithoutWaitCursor()
+        ' A later line shorter than the first is read with its fields; a file narrower than the
+        ' layout is refused with a message.
+        Dim file = Path.GetFullPath("short.csv")
+        IO.File.WriteAllText(file, "1;2026002;Z 0001112223;Petra;Svobodova;0;CZK;Brno;603111222" & vbLf & "2;2026003;Z 0001112224" & vbLf)
+        Dim form = UI.Start()
+        Dialogs.FileDialog = form.OpenFileDialog1
+        Dialogs.FileToOpen = file
+        UI.Click(form, "BtnZasilkovnaImport_Click")
+        Check.Equal("Z 0001112224", UI.Column(form.DataGridCsvImport, 1, "Column2"))
+        Check.IsTrue(form.BtnSaveImport.Enabled AndAlso form.Cursor IsNot Cursors.WaitCursor, "short line read")
+        IO.File.WriteAllText(file, "U000111222,Petra,Svobodova" & vbLf)
+        form = UI.Start()
+        Dialogs.FileDialog = form.OpenFileDialog1
+        Dialogs.FileToOpen = file
+        UI.Click(form, "BtnUlozenkaImport_Click")
+        Check.Contains("Došlo k chybě!", Dialogs.All)
+        Check.IsTrue(form.Cursor IsNot Cursors.WaitCursor, "cursor after a narrow file")
+    End Sub
+
     Public Sub PodaniOnlineImportFillsGrid()
         Dim form = Import("BtnPodaniOnlineImport_Click", "podani_online.csv")
         Check.Equal(2, form.DataGridCsvImport.RowCount)
