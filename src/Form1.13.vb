@@ -316,7 +316,7 @@ Partial Public Class Form1
 
         Me.Cursor = Cursors.WaitCursor
         ToolStripProgressBar1.Minimum = 1
-        ToolStripProgressBar1.Maximum = DataGridHead.Rows.Count
+        ToolStripProgressBar1.Maximum = Math.Max(DataGridHead.Rows.Count, 1)
         ToolStripProgressBar1.Value = 1
         ToolStripProgressBar1.Step = 1
         For j As Integer = 0 To DataGridHead.Rows.Count - 1

@@ -44,7 +44,7 @@ Partial Public Class Form1
 
             SRZasilkovna = New StreamReader("EmailZasilkovna.txt")
             Do While SRZasilkovna.EndOfStream <> True
-                EmailPodpisovaZpravaText = SRZasilkovna.ReadToEnd()
+                EmailZasilkovnaText = SRZasilkovna.ReadToEnd()
             Loop
             SRZasilkovna.Close()
 
@@ -61,7 +61,7 @@ Partial Public Class Form1
         Me.Cursor = Cursors.WaitCursor
         ToolStripProgressBar1.Visible = True
         ToolStripProgressBar1.Minimum = 1
-        ToolStripProgressBar1.Maximum = DataGridHead.Rows.Count
+        ToolStripProgressBar1.Maximum = Math.Max(DataGridHead.Rows.Count, 1)
         ToolStripProgressBar1.Value = 1
         ToolStripProgressBar1.Step = 1
 
@@ -248,6 +248,8 @@ Partial Public Class Form1
                         End With
                     Catch ex As Exception
                         MsgBox(ex.Message)
+                        Me.Cursor = Cursors.Arrow
+                        Exit Sub
                     End Try
 
                 ElseIf Type.ToString() = "U1FMRTE=" Then
@@ -278,8 +280,8 @@ Partial Public Class Form1
                         Dim NewePrice As String
                         NewePrice = DataGridFa.Rows(countDgrid).Cells("KcJedn").Value.ToString
                         ' For example, "199,0000" becomes "199,00" before it goes into the item
-                        ' table.
-                        NewePrice = Replace(NewePrice, "0000", "00")
+                        ' table; the whole part is left as it is.
+                        If NewePrice Like "*[.,]0000" Then NewePrice = Strings.Left(NewePrice, Len(NewePrice) - 2)
                         CarkaHTML = CarkaHTML & "<tr><td>" & DataGridFa.Rows(countDgrid).Cells("SText").Value.ToString & "</td><td>&nbsp; &nbsp;" & DataGridFa.Rows(countDgrid).Cells("Mnozstvi").Value.ToString & DataGridFa.Rows(countDgrid).Cells("MJ").Value.ToString & "</td><td>&nbsp; &nbsp;" & NewePrice & "Kč</td></tr>"
                     Next
                     CarkaHTML = CarkaHTML & "</table></p>"
@@ -293,6 +295,8 @@ Partial Public Class Form1
                     EmailText = TextNadpisEmailu & EmailPPLtext & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
                 ElseIf NumberOfPack.StartsWith("Z") Then 'podminka pro Zasilkovnu
                     EmailText = TextNadpisEmailu & EmailZasilkovnaText & CarkaHTML & KcTotal & DobirkaMsg & EmailPodpisovaZpravaText
+                Else ' cislo, co nepoznam: email bez sablony dopravce a bez trackingu
+                    EmailText = TextNadpisEmailu & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
                 End If
 
                 ' The bar moves only for rows that have an email address, so it may not reach

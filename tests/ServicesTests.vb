@@ -106,6 +106,26 @@ Public Class ServicesTests
         Check.Equal(0, Mails().Count)
     End Sub
 
+    Public Sub EmailOfUnknownCarrierCarriesItsOwnOrderAndPrices()
+        Dim form = LoadEmails()
+        form.DataGridHead.Rows(3).Cells("Pozn2").Value = "X1234567"
+        UI.Click(form, "BtnSendEmail_Click")
+        Dim sent = Mails()
+        Check.Equal(2, sent.Count)
+        Check.IsTrue(Not sent(1).Contains("OBJ1001 byla předána"), "no text of the row before")
+        Check.Contains("Hlavná 8", sent(1))
+        Check.Contains("<td>&nbsp; &nbsp;10000.00Kč</td>", sent(1))
+    End Sub
+
+    Public Sub SendingWithoutRowsReportsNothingSent()
+        Dim form = UI.Start()
+        UI.Click(form, "BtnSendEmail_Click")
+        Check.Contains("Počet odeslaných emailových zpráv: 0", Dialogs.All)
+        Dialogs.Answers.Enqueue(DialogResult.No)
+        UI.Click(form, "BtnSendSMS_Click")
+        Check.Contains("Bylo úspěšně odesláno 0 SMS zpráv.", Dialogs.All)
+    End Sub
+
     ''' <summary>Loads the delivery-check rows for a carrier and checks them at its service.</summary>
     Private Function CheckDelivery(carrier As RadioButton, form As Form1) As DataGridView
         carrier.Checked = True

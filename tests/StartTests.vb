@@ -51,6 +51,16 @@ Public Class StartTests
             Check.Equal(original, shownText, "text shown")
             Check.Equal("<p>Upraveno #CisloObjednavky#</p>", File.ReadAllText("EmailPPL.txt"))
             Check.Contains("Text byl uložen do souboru EmailPPL.txt", Dialogs.All)
+            ' A template that cannot be written is not reported as saved, and its editor stays open.
+            Dialogs.Texts.Clear()
+            Dim unsaved = New FormEmailEdit
+            Dim options = CType(GetType(Form1).Assembly.GetType("TelvoTix.My.MyProject+MyForms").GetProperty("Options").GetValue(
+                GetType(Form1).Assembly.GetType("TelvoTix.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)), Options)
+            options.TextEmailButtonEdit = "no-such-folder/EmailPPL"
+            unsaved.Show()
+            UI.Click(unsaved, "BtnSaveEmailEdit_Click")
+            Check.Contains("Error opening no-such-folder/EmailPPL.txt", Dialogs.All)
+            Check.IsTrue(Not Dialogs.All.Contains("Text byl uložen") AndAlso unsaved.Visible, "not saved: " & Dialogs.All)
         Finally
             File.WriteAllText("EmailPPL.txt", original)
         End Try

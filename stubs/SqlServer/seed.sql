@@ -44,6 +44,7 @@ INSERT INTO FApol (ID, RefAg, RefSKz, Mnozstvi, SText, MJ, KcJedn) VALUES
  (2, 1, NULL, 1, 'Doprava', '', 300),
  (3, 3, 2, 3, 'Hrnek', 'ks', 120),
  (4, 3, 3, 2, 'Konvice', 'ks', 1030),
- (5, 4, 1, 1, 'Kniha', 'ks', 450);
+ (5, 4, 1, 1, 'Kniha', 'ks', 450),
+ (6, 4, NULL, 1, 'Pojištění', '', 10000);
 
 INSERT INTO SKz (ID, Hmotnost) VALUES (1, 0.4), (2, NULL), (3, 1.25);
