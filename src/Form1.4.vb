@@ -106,7 +106,7 @@ Partial Public Class Form1
                 Try
                     If InputType.ToString = "manual" Or InputType.ToString = "false" Then
                         DataGridHead.Columns("Pozn2").HeaderText = "Typ zásilky"
-                        DataGridHead.Columns(MultiZasilkyPole.ToString).HeaderText = "Typ zásilky"
+                        If MultiZasilkyPole.ToString <> "false" Then DataGridHead.Columns(MultiZasilkyPole.ToString).HeaderText = "Typ zásilky"
                     End If
                 Catch ex As Exception
                     MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba 140A1")
@@ -214,10 +214,10 @@ Partial Public Class Form1
             Try
                 ' The deposit KcZaloha is added onto KcCelkem. For example, a total of 1200 with a
                 ' deposit of 300 shows 1500. Both values are converted to Integer with banker's
-                ' rounding, so 1200.5 becomes 1200. A conversion error stops the loop in the empty
-                ' Catch with no message: earlier rows keep the deposit and later rows go without
-                ' it.
+                ' rounding, so 1200.5 becomes 1200. A row with an empty deposit or total is left as
+                ' it is.
                 For ii = 0 To DataGridHead.Rows.Count - 1 'Řádek
+                    If IsDBNull(DataGridHead.Rows(ii).Cells("KcZaloha").Value) Or IsDBNull(DataGridHead.Rows(ii).Cells("KcCelkem").Value) Then Continue For
                     pre = DataGridHead.Rows(ii).Cells("KcZaloha").Value
                     post = DataGridHead.Rows(ii).Cells("KcCelkem").Value
                     If pre <> 0 Then
@@ -483,7 +483,7 @@ Partial Public Class Form1
         Try
             For iCou = 0 To DataGridViewFaPol.Rows.Count - 1
                 Dim SKz As String = DataGridViewFaPol.Rows(iCou).Cells("RefSkz").Value.ToString
-                Dim Mnoz As Integer = DataGridViewFaPol.Rows(iCou).Cells("Mnozstvi").Value
+                Dim Mnoz As Integer = If(IsDBNull(DataGridViewFaPol.Rows(iCou).Cells("Mnozstvi").Value), 0, DataGridViewFaPol.Rows(iCou).Cells("Mnozstvi").Value)
 
                 ' Items without a stock reference add no weight.
                 If SKz = "" Then
@@ -543,8 +543,8 @@ Partial Public Class Form1
                             Dim Testovani As String = DataGridViewSkz.Rows(iCou2).Cells("Hmotnost").Value.ToString
                             If Testovani = "" Then
                             Else
-                                ' Quantity is converted to Integer, so 2.5 becomes 2, and below 1
-                                ' nothing is added. Example: 0.4 kg × 3 adds 1.2.
+                                ' Quantity is converted to Integer, so 2.5 becomes 2, and below 1,
+                                ' or empty, nothing is added. Example: 0.4 kg × 3 adds 1.2.
                                 If Mnoz >= 1 Then
                                     Kg = Kg + (DataGridViewSkz.Rows(iCou2).Cells("Hmotnost").Value * Mnoz)
                                 End If

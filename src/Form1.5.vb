@@ -18,10 +18,9 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub DataGridView_CellEnter(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridHead.CellEnter
 
-        ' If either setting is "false", neither lookup runs and both labels keep whatever the
+        ' If both settings are "false", neither lookup runs and both labels keep whatever the
         ' previous row left in them.
-        If TelefonFromAD.ToString() = "false" Then Exit Sub
-        If EmailFromAD.ToString() = "false" Then Exit Sub
+        If TelefonFromAD.ToString() = "false" And EmailFromAD.ToString() = "false" Then Exit Sub
 
         Dim TelefonBack As String
         Dim EmailBack As String
@@ -423,8 +422,9 @@ Partial Public Class Form1
 
                 For r = 0 To DataGridHead.Rows.Count - 1
                     ' Conversion to Integer rounds, so 1000.60 becomes 1001 before adding. A total
-                    ' of 1000 with a deposit of 500 shows 1500. A null amount raises and ends the
-                    ' loop silently, so later rows keep their unadjusted totals.
+                    ' of 1000 with a deposit of 500 shows 1500. A row with a null amount is left as
+                    ' it is.
+                    If IsDBNull(DataGridHead.Rows(r).Cells("KcZaloha").Value) Or IsDBNull(DataGridHead.Rows(r).Cells("KcCelkem").Value) Then Continue For
                     Dim Zaloha As Integer = DataGridHead.Rows(r).Cells("KcZaloha").Value
                     Dim Total As Integer = DataGridHead.Rows(r).Cells("KcCelkem").Value
 
@@ -483,7 +483,7 @@ Partial Public Class Form1
                     PhoneNumber = ""
                 ElseIf TelefonFromAD.ToString() <> "true" Then
                     ' Any setting other than "true" or "false" is taken as a column name in
-                    ' DataGridHead. An unknown name raises and ends the whole loop.
+                    ' DataGridHead. An unknown name raises, ends the whole loop and is reported.
                     PhoneNumber = DataGridHead.Rows(my).Cells(TelefonFromAD.ToString()).Value.ToString()
                 End If
 
@@ -511,7 +511,7 @@ Partial Public Class Form1
             Next
 
         Catch ex As Exception
-
+            MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba!")
         End Try
 
     End Sub
@@ -598,8 +598,9 @@ Partial Public Class Form1
                 DataGridHead.Columns.Item("CisloObj").Visible = True
 
             Catch ex As Exception
-                ' A missing column ends the method without a message. The columns hidden above
-                ' stay hidden.
+                ' A missing column ends the method with a message. The columns hidden above stay
+                ' hidden.
+                MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba LDE1")
                 Me.Cursor = Cursors.Arrow
                 Exit Sub
             End Try
@@ -674,7 +675,8 @@ Partial Public Class Form1
 
                 For r = 0 To DataGridHead.Rows.Count - 1
                     ' The deposit is added back as in the SMS view. The same rounding applies, and
-                    ' a null amount stops the remaining rows in the same way.
+                    ' a row with a null amount is left as it is.
+                    If IsDBNull(DataGridHead.Rows(r).Cells("KcZaloha").Value) Or IsDBNull(DataGridHead.Rows(r).Cells("KcCelkem").Value) Then Continue For
                     Dim Zaloha As Integer = DataGridHead.Rows(r).Cells("KcZaloha").Value
                     Dim Total As Integer = DataGridHead.Rows(r).Cells("KcCelkem").Value
 

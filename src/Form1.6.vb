@@ -28,7 +28,7 @@ Partial Public Class Form1
 
                         ' Only the first row with a matching ID is used. A row with no match keeps
                         ' its current Utvar2.
-                        If (DataGridViewAD.Rows(i).Cells("ID").Value = NewID) Then
+                        If (Convert.ToString(DataGridViewAD.Rows(i).Cells("ID").Value) = NewID) Then
                             NewEmail = DataGridViewAD.Rows(i).Cells("Email").Value.ToString
                             If NewEmail <> "" Then
                                 DataGridHead.Rows(j).Cells("Utvar2").Value = NewEmail.ToString
@@ -167,20 +167,22 @@ Partial Public Class Form1
             End Try
         ElseIf Type.ToString = "U1FMRTE=" Then
             Dim SqlStr As String
+            ' CisloZasilkyEmail names the parcel number column of FA, and "false" means Pozn2.
+            Dim PoleZasilky As String = If(CisloZasilkyEmail.ToString = "false", "Pozn2", CisloZasilkyEmail.ToString)
             ' For DR, parcel numbers starting with NP are accepted as well.
             If Prefix = "DR" Then
-                ' CisloZasilkyEmail is put into the SQL text as a column name, so it must name a
-                ' column of FA. getdate() minus a number subtracts whole days.
+                ' PoleZasilky is put into the SQL text as a column name, so it must name a column
+                ' of FA. getdate() minus a number subtracts whole days.
                 SqlStr = "SELECT * FROM FA WHERE (Datum < getdate() - @DatumMin" &
                 ") AND (Datum > getdate() - @DatumMax" &
                 ") AND KcLikv <> 0  AND RelTPFak = 1 " &
-                "AND RelForUh = 4 AND (" + CisloZasilkyEmail.ToString + " LIKE LEFT('" + Prefix + "%', 13) OR " + CisloZasilkyEmail.ToString + " LIKE LEFT('NP%', 13))" &
+                "AND RelForUh = 4 AND (" + PoleZasilky + " LIKE LEFT('" + Prefix + "%', 13) OR " + PoleZasilky + " LIKE LEFT('NP%', 13))" &
                 " ORDER by Datum"
             Else
                 SqlStr = "SELECT * FROM FA WHERE (Datum < getdate() - @DatumMin" &
                 ") AND (Datum > getdate() - @DatumMax" &
                 ") AND KcLikv <> 0  AND RelTPFak = 1 " &
-                "AND RelForUh = 4 AND " + CisloZasilkyEmail.ToString + " LIKE LEFT('" + Prefix + "%', 13) ORDER by Datum"
+                "AND RelForUh = 4 AND " + PoleZasilky + " LIKE LEFT('" + Prefix + "%', 13) ORDER by Datum"
             End If
 
             Try

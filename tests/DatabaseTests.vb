@@ -117,6 +117,20 @@ Public Class DatabaseTests
         Check.Contains("V zadaném rozsahu datumů nebyly nalezeny žádné záznamy.", Dialogs.All)
     End Sub
 
+    Public Sub LoadsFollowTheirFalseSettings()
+        ' Manual shipment type with no type column, and the parcel number in Pozn2 ("false").
+        Dim form = UI.Start()
+        UI.Setting(form, "InputType", "manual")
+        UI.Click(form, "BtnLoadDataExport_Click")
+        Check.Equal("", Dialogs.All, "messages")
+        Check.Equal("Typ zásilky|Firma", form.DataGridHead.Columns("Pozn2").HeaderText & "|" & form.DataGridHead.Columns("Firma2").HeaderText)
+        UI.Setting(form, "CisloZasilkyEmail", "false")
+        form.RB_DR.Checked = True
+        UI.Click(form, "BtnLoadDataKD_Click")
+        Check.Equal("", Dialogs.All, "messages")
+        Check.Equal(2, form.DataGridHead.RowCount)
+    End Sub
+
     Public Sub WrongLoginShowsTheServersRefusal()
         Dim form = UI.Start()
         UI.Setting(form, "Password", "wrong")
