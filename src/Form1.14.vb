@@ -296,7 +296,7 @@ Partial Public Class Form1
                 ElseIf NumberOfPack.StartsWith("Z") Then 'podminka pro Zasilkovnu
                     EmailText = TextNadpisEmailu & EmailZasilkovnaText & CarkaHTML & KcTotal & DobirkaMsg & EmailPodpisovaZpravaText
                 Else ' cislo, co nepoznam: email bez sablony dopravce a bez trackingu
-                    EmailText = TextNadpisEmailu & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
+                    EmailText = TextNadpisEmailu & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & EmailPodpisovaZpravaText
                 End If
 
                 ' The bar moves only for rows that have an email address, so it may not reach
