@@ -2,7 +2,6 @@ Option Explicit Off
 Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports System.Text
-Imports TelvoTix.Globals
 Imports System.Net.Mail
 
 Partial Public Class Form1

@@ -9,7 +9,6 @@ Imports System.Text
 Imports System.Drawing
 
 Imports System.Net.Mail
-Imports TelvoTix.Global_Variables
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
