@@ -284,7 +284,7 @@ Partial Public Class Form1
             DataGridHead.ReadOnly = True
 
         Catch ex As Exception
-            MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba 322")
+            MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba 322")
         End Try
 
     End Sub
@@ -436,7 +436,7 @@ Partial Public Class Form1
             End Try
 
         Catch ex As Exception
-            MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba!")
+            MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
             Me.Cursor = Cursors.Arrow
         End Try
 
@@ -511,7 +511,7 @@ Partial Public Class Form1
             Next
 
         Catch ex As Exception
-            MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba!")
+            MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
         End Try
 
     End Sub
@@ -600,7 +600,7 @@ Partial Public Class Form1
             Catch ex As Exception
                 ' A missing column ends the method with a message. The columns hidden above stay
                 ' hidden.
-                MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba LDE1")
+                MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba LDE1")
                 Me.Cursor = Cursors.Arrow
                 Exit Sub
             End Try
@@ -612,7 +612,7 @@ Partial Public Class Form1
                 DataGridHead.Columns.Item("Firma2").DisplayIndex = 3
 
             Catch ex As Exception
-                MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba LDE2")
+                MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba LDE2")
                 Me.Cursor = Cursors.Arrow
                 Exit Sub
             End Try
@@ -663,7 +663,7 @@ Partial Public Class Form1
                 DataGridHead.Columns.Item("VarSym").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
 
             Catch ex As Exception
-                MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba LDE3")
+                MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba LDE3")
                 Me.Cursor = Cursors.Arrow
                 Exit Sub
             End Try
@@ -689,7 +689,7 @@ Partial Public Class Form1
 
 
         Catch ex As Exception
-            MsgBox("Došlo k chybě! " & ex.Message, 48, "Chyba LDE0")
+            MsgBox("Došlo k chybě! " & ex.Message, MsgBoxStyle.Exclamation, "Chyba LDE0")
             Me.Cursor = Cursors.Arrow
         End Try
 
