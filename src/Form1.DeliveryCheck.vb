@@ -78,8 +78,6 @@ Partial Public Class Form1
                         xmlDocDR.Load(urlAddress)
                         Dim xmlnodeslistState As XmlNodeList = xmlDocDR.GetElementsByTagName("state")
 
-                        Dim xmlnodeslistDate As String = Nothing
-
                         ' Every state element rewrites the cell, so the last listed state with a
                         ' known id decides the text and colour shown. Ids not listed here leave
                         ' the cell as it was.
@@ -179,7 +177,6 @@ Partial Public Class Form1
                         xmldoc.LoadXml(responseFromServer)
                         'Zpracování odpovědi XML
                         Dim xmlnodeslist As XmlNodeList = xmldoc.GetElementsByTagName("statusCode")
-                        Dim xmlnodeDekoduj As String = Nothing
 
                         ' Status codes not listed here leave the cell unchanged. A response
                         ' without statusCode makes Item(0) Nothing, and the outer Catch then ends

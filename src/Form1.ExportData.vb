@@ -343,10 +343,7 @@ Partial Public Class Form1
             If HmotnostPole.ToString = "real" Then
                 Dim ID As String = DataGridHead.Rows(i).Cells("ID").Value.ToString
                 RealHmotnost(ID)
-                Dim kgpom As String
-                kgpom = Kg.ToString
                 DataGridHead.Rows(i).Cells("Pozn").Value = Kg.ToString
-                kgpom = DataGridHead.Rows(i).Cells("Pozn").Value.ToString
             End If
             If HmotnostPole.ToString = "math1" Then
 
@@ -354,8 +351,6 @@ Partial Public Class Form1
                 ' Weight is the total divided by 1000, so 2500 Kč gives 2.5. This runs after the
                 ' deposit was added, so the deposit counts toward the weight.
                 DataGridHead.Rows(i).Cells("Pozn").Value = DataGridHead.Rows(i).Cells("KcCelkem").Value / 1000
-                Dim kgpom As String
-                kgpom = DataGridHead.Rows(i).Cells("Pozn").Value.ToString
 
             End If
 

@@ -201,10 +201,6 @@ Partial Public Class Form1
         End If
 
 
-        Dim dataSet As New DataSet()
-
-        dataSet.Locale = CultureInfo.InvariantCulture
-
         DataGridHead.DataSource = bindingSource1
         DataGridHead.Visible = True
         DataGridHead.ColumnHeadersDefaultCellStyle.Font = Font8

@@ -13,7 +13,6 @@ Partial Public Class Form1
 
     Private Sub BtnUlozenkaImport_Click(sender As Object, e As EventArgs) Handles BtnUlozenkaImport.Click
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
-        Dim sDirectory As String = Path.GetDirectoryName(OpenFileDialog1.FileName)
         Dim sFileName As String = OpenFileDialog1.FileName
         Me.Cursor = Cursors.WaitCursor()
         DataGridCsvImport.DefaultCellStyle.Font = Font8
@@ -108,7 +107,6 @@ Partial Public Class Form1
 
     Private Sub BtnZasilkovnaImport_Click(sender As Object, e As EventArgs) Handles BtnZasilkovnaImport.Click
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
-        Dim sDirectory As String = Path.GetDirectoryName(OpenFileDialog1.FileName)
         Dim sFileName As String = OpenFileDialog1.FileName
         Me.Cursor = Cursors.WaitCursor
         DataGridCsvImport.DefaultCellStyle.Font = Font8
@@ -287,12 +285,10 @@ Partial Public Class Form1
 
         Try
             bindingSource1.EndEdit()
-            dsImport.GetChanges()
-            Dim DT As New DataTable
+            Dim DT As DataTable
 
             bindingSource1 = DataGridHead.DataSource
             DT = bindingSource1.DataSource
-            DT.GetChanges()
             If Type.ToString = "TURC" Then dataAdapter.Update(DT) Else If Type.ToString = "U1FMRTE=" Then dataAdapterSQL.Update(DT)
         Catch Ex As Exception
             MsgBox("Chyba 2 " & Ex.ToString, MsgBoxStyle.Exclamation)

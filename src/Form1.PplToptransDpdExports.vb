@@ -15,9 +15,7 @@ Partial Public Class Form1
         ToolStripProgressBar1.PerformStep()
 
         Dim poznamka_uh As String
-        Dim formatted_number As String
 
-        Dim strCsv As String
         ' Encoding.Default is the machine's ANSI code page, so Czech diacritics in the CSV depend
         ' on the Windows locale.
         Dim encoding As Encoding = System.Text.Encoding.Default
@@ -58,14 +56,11 @@ Partial Public Class Form1
         Dim dobirka As Integer              'částka v kč, tzn. = 0
         Dim var_symb As String 	            'VS z našeho fakturačního systému
         Dim dobirka_at_de As String
-        Dim dobirka_sk As String            'CmCelkem pro slovensko 
 
-        ' Assigning "0" to an Integer, and the later Object comparisons such as Value <> "0" and
-        ' Value = 172, compile only with Option Strict Off and are resolved at run time.
-        Dim j As Integer = "0"
+        ' The Object comparisons such as Value <> "0" and Value = 172 compile only with Option
+        ' Strict Off and are resolved at run time.
+        Dim j As Integer
         Dim PocetZapsanych As Integer = 0
-
-        Dim mob_slovensko As String
 
         Dim refERP_ad As String
         Dim ZkratkaRefFirmy As String
@@ -436,8 +431,6 @@ Partial Public Class Form1
 
     Private Sub BtnDPDexport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDPDexport.Click
 
-        Dim mobrec As String
-        Dim strCsv As String
         Dim encoding As Encoding = System.Text.Encoding.Default
         Dim strCsvTitles As String
         Dim OutFile1 As String
@@ -477,10 +470,9 @@ Partial Public Class Form1
 
         Dim refERP_ad As String
 
-        Dim j As Integer = "0"
+        Dim j As Integer
         Dim PocetZapsanych As Integer = 0
 
-        Dim ZkratkaRefFirmy As String
         For j = 0 To DataGridHead.Rows.Count - 1
             Try
 

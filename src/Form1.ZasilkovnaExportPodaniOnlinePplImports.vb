@@ -275,14 +275,13 @@ Partial Public Class Form1
         OpenFileDialog1.Title = "Zvolte CSV soubor pro import"
         ' Cancelling leaves the grid and ImportSaveID unchanged.
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
-        Dim Filepath As String = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
-        Dim FilePath2 As String = OpenFileDialog1.FileName
+        Dim FilePath As String = OpenFileDialog1.FileName
         Me.Cursor = Cursors.WaitCursor
         DataGridCsvImport.DefaultCellStyle.Font = Font8
 
         Dim i3 As Integer
         Try
-            Dim TextFileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(FilePath2, System.Text.Encoding.Default)
+            Dim TextFileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(FilePath, System.Text.Encoding.Default)
             TextFileReader.TextFieldType = FileIO.FieldType.Delimited
             TextFileReader.SetDelimiters(";")
             Dim TextFileTable As DataTable = Nothing
@@ -419,11 +418,10 @@ Partial Public Class Form1
             OpenFileDialog1.Title = "Zvolte CSV soubor pro import"
             If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
 
-            Dim Filepath As String = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
-            Dim FilePath2 As String = OpenFileDialog1.FileName
+            Dim FilePath As String = OpenFileDialog1.FileName
             Me.Cursor = Cursors.WaitCursor
             DataGridCsvImport.DefaultCellStyle.Font = Font8
-            Dim TextFileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(FilePath2, System.Text.Encoding.Default)
+            Dim TextFileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(FilePath, System.Text.Encoding.Default)
 
             TextFileReader.TextFieldType = FileIO.FieldType.Delimited
             TextFileReader.SetDelimiters(";")
