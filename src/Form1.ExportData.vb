@@ -14,7 +14,7 @@ Partial Public Class Form1
     Private Sub LoadDataExport()
         DataGridHead.ReadOnly = False
         DataGridHead.DataSource = Nothing
-        dsHealth.Clear()
+        dsHead.Clear()
         DataGridHead.Refresh()
         LoadDataDatagridHead()
         Dim i As Integer 'iterace sloupců
@@ -26,7 +26,7 @@ Partial Public Class Form1
         Dim sum As Integer
 
         '---
-        Dim ZasilkyTypeBonus As String 'hodnota zásilek vložená do všech řádků bez ohledu na data
+        Dim ZasilkyTypeAll As String 'hodnota zásilek vložená do všech řádků bez ohledu na data
 
         Try
             'nastavení viditelnosti
@@ -235,22 +235,22 @@ Partial Public Class Form1
                 ' rows as loaded.
                 If MultiZasilky.ToString = "false" Then
                     If SingleZasilkyType.ToString <> "false" Then
-                        ZasilkyTypeBonus = SingleZasilkyType.ToString
+                        ZasilkyTypeAll = SingleZasilkyType.ToString
                     Else
-                        ZasilkyTypeBonus = "DR"
+                        ZasilkyTypeAll = "DR"
                     End If
 
 
                     For ii = 0 To DataGridHead.Rows.Count - 1 'Řádek
 
                         If ICO = "25025104" Then
-                            DataGridHead.Rows(ii).Cells("Pozn2").Value = ZasilkyTypeBonus
+                            DataGridHead.Rows(ii).Cells("Pozn2").Value = ZasilkyTypeAll
                         Else
 
                             DataGridHead.Rows(ii).Cells("Pozn").Value = ""
 
                             'typ zásilky není zaznamenán v adresáři, vyplní se zde
-                            DataGridHead.Rows(ii).Cells("Pozn2").Value = ZasilkyTypeBonus
+                            DataGridHead.Rows(ii).Cells("Pozn2").Value = ZasilkyTypeAll
 
                         End If
                     Next

@@ -170,7 +170,7 @@ Partial Public Class Form1
     Private Sub LoadDataDatagridHead()
         'Vycisteni Datagrid head
         DataGridHead.DataSource = Nothing
-        dsHealth.Clear()
+        dsHead.Clear()
         DataGridHead.Refresh()
         'Nacitani novych dat
         If Type.ToString = "TURC" Then
@@ -205,9 +205,9 @@ Partial Public Class Form1
             Try
                 ' Fill opens the connection itself and closes it again afterwards, because it was
                 ' closed when Fill was called.
-                da.Fill(dsHealth, "Kolo")
+                da.Fill(dsHead, "Kolo")
                 With DataGridHead
-                    .DataSource = dsHealth
+                    .DataSource = dsHead
                     .DataMember = "Kolo"
                     .Visible = True
                 End With
@@ -228,9 +228,9 @@ Partial Public Class Form1
             Try
                 conSQL = New SqlConnection(ConnectString)
                 daSQL.SelectCommand = New SqlCommand(LoadDataDatagridHeadPassQuerySQL, conSQL)
-                daSQL.Fill(dsHealth, "Kolo")
+                daSQL.Fill(dsHead, "Kolo")
                 With DataGridHead
-                    .DataSource = dsHealth
+                    .DataSource = dsHead
                     .DataMember = "Kolo"
                     .Visible = True
                 End With

@@ -36,7 +36,7 @@ Partial Public Class Form1
     Dim daKDSQL As New SqlDataAdapter
     Dim daFaPolSQL As New SqlDataAdapter
     Dim daSkzSQL As New SqlDataAdapter
-    Dim dsHealth As New DataSet
+    Dim dsHead As New DataSet
     Dim dsAD As New DataSet
     Dim dsSYS As New DataSet
     Dim dsPolozkyFA As New DataSet
