@@ -39,51 +39,51 @@ Partial Public Class Form1
         Dim Email As String
         Dim CountryCodeGEIS As String
         Dim ExtRefGEIS As String
-        Dim Vyz As String
+        Dim Pozn As String
         Dim Lang As String
-        Dim Tovar As String
-        Dim Cenik As Integer
-        Dim Vs As String
-        Dim VsF As String
+        Dim RelForUh As String
+        Dim Dobirka As Integer
+        Dim VarSym As String
+        Dim VarSym2 As String
         Dim PocetKs As Integer
 
 
         Dim PoznamkaAS2 As String
-        Dim CmCelkem As String
+        Dim Cod As String
 
 
-        Dim PocetRadky As Integer
-        Dim NumberOf As Integer
+        Dim Radek As Integer
+        Dim PocetZapsanych As Integer
 
         '-------------------------------------------------------------------------------------------
-        CmCelkem = "0"
+        Cod = "0"
 
 
-        NumberOf = 0
+        PocetZapsanych = 0
 
         ' Each row has its own Try, so a failing row, e.g. a cell holding Nothing, is reported and
         ' skipped while the rest are still exported.
-        For PocetRadky = 0 To DataGridHead.Rows.Count - 1
+        For Radek = 0 To DataGridHead.Rows.Count - 1
             Try
 
                 ' VarTyp is always "BO" here, which gives the "41" prefix below and allows the
                 ' "40" company suffix.
                 VarTyp = "BO"
-                FirmaGEIS = DataGridHead.Rows(PocetRadky).Cells("Firma2").Value.ToString
-                JmenoGEIS = DataGridHead.Rows(PocetRadky).Cells("Jmeno2").Value.ToString
+                FirmaGEIS = DataGridHead.Rows(Radek).Cells("Firma2").Value.ToString
+                JmenoGEIS = DataGridHead.Rows(Radek).Cells("Jmeno2").Value.ToString
                 If FirmaGEIS = "" Then
                     FirmaGEIS = JmenoGEIS
                 End If
-                UliceGEIS = DataGridHead.Rows(PocetRadky).Cells("Ulice2").Value.ToString
+                UliceGEIS = DataGridHead.Rows(Radek).Cells("Ulice2").Value.ToString
                 Adress1 = ""
                 Adress2 = ""
                 Email2 = ""
                 Phone = ""
                 Email = ""
-                City = DataGridHead.Rows(PocetRadky).Cells("Obec2").Value.ToString
-                ZipCodeGEIS = DataGridHead.Rows(PocetRadky).Cells("PSC2").Value.ToString
+                City = DataGridHead.Rows(Radek).Cells("Obec2").Value.ToString
+                ZipCodeGEIS = DataGridHead.Rows(Radek).Cells("PSC2").Value.ToString
 
-                CountryCodeGEIS = DataGridHead.Rows(PocetRadky).Cells("PSC2").Value.ToString
+                CountryCodeGEIS = DataGridHead.Rows(Radek).Cells("PSC2").Value.ToString
                 If CountryCodeGEIS = "" Then
                     CountryCodeGEIS = "CZ"
                 End If
@@ -91,7 +91,7 @@ Partial Public Class Form1
                 ' Phone and Email start empty on each row, so a row whose RefAD finds no match,
                 ' or a setting matching none of these values, gets none.
                 If TelefonFromAD.ToString = "true" Then ' telefon z AD
-                    Dim RefADtel As String = DataGridHead.Rows(PocetRadky).Cells("RefAD").Value.ToString
+                    Dim RefADtel As String = DataGridHead.Rows(Radek).Cells("RefAD").Value.ToString
                     Dim PocitadloADT As Integer
                     For PocitadloADT = 0 To DataGridViewAD.Rows.Count - 1
                         If DataGridViewAD.Rows(PocitadloADT).Cells("ID").Value = RefADtel Then
@@ -101,16 +101,16 @@ Partial Public Class Form1
                     Next
 
                 ElseIf TelefonFromAD.ToString = "Utvar2" Then ' telefon ze sloupce Útvar2'
-                    Phone = DataGridHead.Rows(PocetRadky).Cells("Utvar2").Value.ToString
+                    Phone = DataGridHead.Rows(Radek).Cells("Utvar2").Value.ToString
                 ElseIf TelefonFromAD.ToString = "Pozn" Then ' telefon ze sloupce Pozn v hlavičce
-                    Phone = DataGridHead.Rows(PocetRadky).Cells("Pozn").Value.ToString
+                    Phone = DataGridHead.Rows(Radek).Cells("Pozn").Value.ToString
                 ElseIf TelefonFromAD.ToString = "Tel" Then ' telefon ze sloupce Tel v hlavičce
-                    Phone = DataGridHead.Rows(PocetRadky).Cells("Tel").Value.ToString
+                    Phone = DataGridHead.Rows(Radek).Cells("Tel").Value.ToString
                     If Phone = "" Then
-                        Phone = DataGridHead.Rows(PocetRadky).Cells("GSM").Value.ToString
+                        Phone = DataGridHead.Rows(Radek).Cells("GSM").Value.ToString
                     End If
                 ElseIf TelefonFromAD.ToString = "GSM" Then ' Telefon ze sloupce GSM v hlavičce
-                    Phone = DataGridHead.Rows(PocetRadky).Cells("GSM").Value.ToString
+                    Phone = DataGridHead.Rows(Radek).Cells("GSM").Value.ToString
                 ElseIf TelefonFromAD.ToString = "false" Then
                     Phone = ""
                 End If
@@ -124,31 +124,31 @@ Partial Public Class Form1
                     If Strings.Left(Phone, 4) = "+420" Then Phone = Strings.Right(Phone, 9)
                 End If
 
-                If VarTyp = "BO" Then CmCelkem = "30000"
-                If VarTyp = "BB" Then CmCelkem = "500"
-                If VarTyp = "BA" Or VarTyp = "R" Or VarTyp = "RD" Then CmCelkem = "0"
+                If VarTyp = "BO" Then Cod = "30000"
+                If VarTyp = "BB" Then Cod = "500"
+                If VarTyp = "BA" Or VarTyp = "R" Or VarTyp = "RD" Then Cod = "0"
 
-                Tovar = DataGridHead.Rows(PocetRadky).Cells("RelForUh").Value.ToString
-                If Tovar = "4" Then
+                RelForUh = DataGridHead.Rows(Radek).Cells("RelForUh").Value.ToString
+                If RelForUh = "4" Then
                     If VarTyp = "BO" Or VarTyp = "BB" Then
                         ExtRefGEIS = "41"
-                        ' Cenik is Integer, so a decimal total is rounded to even, e.g. 1234.5
+                        ' Dobirka is Integer, so a decimal total is rounded to even, e.g. 1234.5
                         ' becomes 1234. A non-numeric value throws and the row is skipped.
-                        Cenik = DataGridHead.Rows(PocetRadky).Cells("KcCelkem").Value
+                        Dobirka = DataGridHead.Rows(Radek).Cells("KcCelkem").Value
                         PocetKs = 1
                     Else
                         ExtRefGEIS = "4"
-                        Cenik = DataGridHead.Rows(PocetRadky).Cells("KcCelkem").Value
+                        Dobirka = DataGridHead.Rows(Radek).Cells("KcCelkem").Value
                         PocetKs = 1
                     End If
                 Else
                     ExtRefGEIS = ""
-                    Cenik = 0
+                    Dobirka = 0
                     PocetKs = 0
                 End If
 
                 If EmailFromAD.ToString = "true" Then ' Email z AD
-                    Dim RefADemail As String = DataGridHead.Rows(PocetRadky).Cells("RefAD").Value.ToString
+                    Dim RefADemail As String = DataGridHead.Rows(Radek).Cells("RefAD").Value.ToString
                     Dim PocitadloAD As Integer
                     For PocitadloAD = 0 To DataGridViewAD.Rows.Count - 1
 
@@ -161,9 +161,9 @@ Partial Public Class Form1
                     Next
 
                 ElseIf EmailFromAD.ToString = "Pozn2" Then ' Email ze sloupce Pozn2
-                    Email = DataGridHead.Rows(PocetRadky).Cells("Pozn2").Value.ToString
+                    Email = DataGridHead.Rows(Radek).Cells("Pozn2").Value.ToString
                 ElseIf EmailFromAD.ToString = "Email" Then ' Email ze sloupce Email v hlavičce
-                    Email = DataGridHead.Rows(PocetRadky).Cells("Email").Value.ToString
+                    Email = DataGridHead.Rows(Radek).Cells("Email").Value.ToString
                 ElseIf EmailFromAD.ToString = "false" Then
                     Email = ""
                 End If
@@ -191,8 +191,8 @@ Partial Public Class Form1
                 End If
 
                 If VarTyp = "BO" Then
-                    Dim FirC As String = DataGridHead.Rows(PocetRadky).Cells("Firma2").Value.ToString
-                    Dim FirS As String = DataGridHead.Rows(PocetRadky).Cells("Firma2").Value.ToString
+                    Dim FirC As String = DataGridHead.Rows(Radek).Cells("Firma2").Value.ToString
+                    Dim FirS As String = DataGridHead.Rows(Radek).Cells("Firma2").Value.ToString
                     If ExtRefGEIS <> "" Then
                         If FirC <> "" Or FirS <> "" Then
                             ExtRefGEIS = ExtRefGEIS + "+" + "40"
@@ -204,31 +204,31 @@ Partial Public Class Form1
                     End If
                 End If
 
-                Dim FirC2 As String = DataGridHead.Rows(PocetRadky).Cells("Firma2").Value.ToString
-                Dim FirS2 As String = DataGridHead.Rows(PocetRadky).Cells("Firma2").Value.ToString
+                Dim FirC2 As String = DataGridHead.Rows(Radek).Cells("Firma2").Value.ToString
+                Dim FirS2 As String = DataGridHead.Rows(Radek).Cells("Firma2").Value.ToString
                 If FirC2 <> "" Or FirS2 <> "" Then
                     Lang = "P"
                 Else
                     Lang = "F"
                 End If
 
-                If DataGridHead.Rows(PocetRadky).Cells("Pozn").Value = Nothing Then
+                If DataGridHead.Rows(Radek).Cells("Pozn").Value = Nothing Then
 
                 End If
 
-                Vyz = DataGridHead.Rows(PocetRadky).Cells("Pozn").Value.ToString
-                Tovar = DataGridHead.Rows(PocetRadky).Cells("RelForUh").Value.ToString
-                If Tovar = "4" Then
-                    VsF = DataGridHead.Rows(PocetRadky).Cells("VarSym").Value.ToString
+                Pozn = DataGridHead.Rows(Radek).Cells("Pozn").Value.ToString
+                RelForUh = DataGridHead.Rows(Radek).Cells("RelForUh").Value.ToString
+                If RelForUh = "4" Then
+                    VarSym2 = DataGridHead.Rows(Radek).Cells("VarSym").Value.ToString
 
                 Else
-                    VsF = DataGridHead.Rows(PocetRadky).Cells("VarSym").Value.ToString
+                    VarSym2 = DataGridHead.Rows(Radek).Cells("VarSym").Value.ToString
                 End If
 
                 If Strings.Left(ExtRefGEIS, 2) = "41" Then
-                    Vs = VsF
+                    VarSym = VarSym2
                 Else
-                    Vs = ""
+                    VarSym = ""
                 End If
 
                 If PoznamkaAS.ToString = "false" Then
@@ -236,7 +236,7 @@ Partial Public Class Form1
                 Else
                     ' PoznamkaAS names a grid column, and "false" turns the note off. A name that
                     ' is not a column throws and the row is skipped.
-                    PoznamkaAS2 = DataGridHead.Rows(PocetRadky).Cells(PoznamkaAS.ToString).Value.ToString
+                    PoznamkaAS2 = DataGridHead.Rows(Radek).Cells(PoznamkaAS.ToString).Value.ToString
                     If PoznamkaAS.ToString = "cislo" Then
                         PoznamkaAS2 = "Faktura číslo: " + PoznamkaAS2
                     End If
@@ -244,14 +244,14 @@ Partial Public Class Form1
 
                 ' Rows that throw before this point get no number, and a refused row gives its
                 ' number back.
-                NumberOf = NumberOf + 1
+                PocetZapsanych = PocetZapsanych + 1
 
                 'Begin program writing to file
 
-                If DataGridHead.Rows(PocetRadky).Cells("CmCelkem").Value <> "0" Then
+                If DataGridHead.Rows(Radek).Cells("CmCelkem").Value <> "0" Then
 
-                    If Tovar = "4" Then
-                        Cenik = DataGridHead.Rows(PocetRadky).Cells("CmCelkem").Value
+                    If RelForUh = "4" Then
+                        Dobirka = DataGridHead.Rows(Radek).Cells("CmCelkem").Value
                         PocetKs = 1
                     Else
                         PocetKs = 0
@@ -260,16 +260,16 @@ Partial Public Class Form1
 
                     If FirC2 = "24294195" Then
                         ' Field order is number, company, name, street, city, ZIP, phone, price,
-                        ' pieces, VsF, e-mail, note, then "SK". Rows at the other branch end with
+                        ' pieces, VarSym2, e-mail, note, then "SK". Rows at the other branch end with
                         ' two empty fields instead.
-                        writer.WriteLine(NumberOf & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & "SK")
+                        writer.WriteLine(PocetZapsanych & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Dobirka & ";" & PocetKs & ";" & VarSym2 & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & "SK")
                     Else
                         MsgBox("Byla nalezena označená faktura v jiné měně - pro tuto funkci exportu nemáte zakoupenou licenci. Označujte pouze faktury v CZK, popř. kontaktujte autora programu pro dokoupení potřebné licence.", MsgBoxStyle.Exclamation, "Chyba licence!")
-                        NumberOf = NumberOf - 1
+                        PocetZapsanych = PocetZapsanych - 1
                     End If
 
                 Else
-                    writer.WriteLine(NumberOf & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Cenik & ";" & PocetKs & ";" & VsF & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & ";")
+                    writer.WriteLine(PocetZapsanych & "" & ";" & CsvPole(FirmaGEIS) & ";" & CsvPole(JmenoGEIS) & ";" & CsvPole(UliceGEIS) & ";" & CsvPole(City) & ";" & ZipCodeGEIS & ";" & CsvPole(Phone) & ";" & Dobirka & ";" & PocetKs & ";" & VarSym2 & ";" & CsvPole(Email) & ";" & CsvPole(PoznamkaAS2) & ";" & ";")
                 End If
 
             Catch ex As Exception
@@ -282,8 +282,8 @@ Partial Public Class Form1
 
         Console.WriteLine(My.Computer.FileSystem.ReadAllText(cestaGEIS))
 
-        ' NumberOf counts the rows written, so rows that failed or were refused are left out.
-        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GEIS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & NumberOf & "ks", MsgBoxStyle.Information, "Informace")
+        ' PocetZapsanych counts the rows written, so rows that failed or were refused are left out.
+        MsgBox("Soubor CSV byl úspěšně vyexportován do zadaného umístění:" & vbLf & vbLf & Cesta_CSV_GEIS.ToString & vbLf & vbLf & "Celkový počet zásilek: " & PocetZapsanych & "ks", MsgBoxStyle.Information, "Informace")
 
     End Sub
 

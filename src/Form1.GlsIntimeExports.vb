@@ -25,13 +25,13 @@ Partial Public Class Form1
         Dim Obj_jmeno, Zkratka, TextEmail, FullName, DOB, Tel,
             Zeme, PSC2, Obec2, Ulice2, Firma2, Jmeno2 As String
         Dim RelForUh As String
-        Dim CenaSKDPH As String
+        Dim RelForUh1 As String
         Dim VarSym As String
         Dim TextPozn As String
         Dim CharPozn As String
-        Dim CenaCm As String
+        Dim Dobirka As String
 
-        Dim shipmentPrice As String = "0"
+        Dim Cod As String = "0"
         '-------------------------------------------------------------------------------------HEAD
 
         writer_GLS.WriteLine("celkova_cena;jmeno;ulice;mesto;psc;republika;telefon;cislo_objednavky;nic;email;")
@@ -45,7 +45,7 @@ Partial Public Class Form1
         For radek0 = 0 To DataGridHead.Rows.Count - 1 Step +1
             Try
                 ' Zkratka is "BO" for every row, so the BO branches below are the ones taken:
-                ' shipmentPrice "30000" and base code "41" on payment rows.
+                ' Cod "30000" and base code "41" on payment rows.
                 Zkratka = "BO"
                 Firma2 = DataGridHead.Rows(radek0).Cells("Firma2").Value.ToString
                 Jmeno2 = DataGridHead.Rows(radek0).Cells("Jmeno2").Value.ToString
@@ -94,13 +94,13 @@ Partial Public Class Form1
 
 
                 If Zkratka = "BO" Then
-                    shipmentPrice = "30000"
+                    Cod = "30000"
                 End If
                 If Zkratka = "BB" Then
-                    shipmentPrice = "500"
+                    Cod = "500"
                 End If
                 If Zkratka = "BA" Or Zkratka = "R" Or Zkratka = "RD" Then
-                    shipmentPrice = "0"
+                    Cod = "0"
                 End If
 
                 RelForUh = DataGridHead.Rows(radek0).Cells("RelForUh").Value.ToString
@@ -108,15 +108,15 @@ Partial Public Class Form1
                 ' all other rows are written with "0".
                 If RelForUh = "4" Then 'uhrady
                     If Zkratka = "BO" Or Zkratka = "BB" Then
-                        CenaSKDPH = "41"
-                        CenaCm = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
+                        RelForUh1 = "41"
+                        Dobirka = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
                     Else
-                        CenaSKDPH = "4"
-                        CenaCm = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
+                        RelForUh1 = "4"
+                        Dobirka = DataGridHead.Rows(radek0).Cells("KcCelkem").Value
                     End If
                 Else 'vratky a ostatni
-                    CenaSKDPH = ""
-                    CenaCm = "0"
+                    RelForUh1 = ""
+                    Dobirka = "0"
                 End If
 
 
@@ -142,22 +142,22 @@ Partial Public Class Form1
                 ' phone and e-mail give "41+45", e-mail only gives "41+46", phone only gives
                 ' "41+34", and neither leaves "41". With an empty base the codes are written
                 ' without the plus, e.g. "45", or the value stays empty.
-                If Not CenaSKDPH = "" Then
+                If Not RelForUh1 = "" Then
                     If Not Tel = "" And Not TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "+45"
+                        RelForUh1 = RelForUh1 & "+45"
                     ElseIf Tel = "" And Not TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "+46"
+                        RelForUh1 = RelForUh1 & "+46"
                     ElseIf Not Tel = "" And TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "+34"
+                        RelForUh1 = RelForUh1 & "+34"
                     End If
 
                 Else
                     If Not Tel = "" And Not TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "45"
+                        RelForUh1 = RelForUh1 & "45"
                     ElseIf Tel = "" And Not TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "46"
+                        RelForUh1 = RelForUh1 & "46"
                     ElseIf Not Tel = "" And TextEmail = "" Then
-                        CenaSKDPH = CenaSKDPH & "34"
+                        RelForUh1 = RelForUh1 & "34"
                     End If
 
                 End If
@@ -178,23 +178,23 @@ Partial Public Class Form1
 
                 ' Only a code starting with "41", i.e. a payment row, carries the variable symbol
                 ' into CharPozn.
-                If Microsoft.VisualBasic.Left(CenaSKDPH, 2) = "41" Then
+                If Microsoft.VisualBasic.Left(RelForUh1, 2) = "41" Then
                     CharPozn = VarSym
                 Else
                     CharPozn = ""
                 End If
 
 
-                Dim Advice As String
+                Dim Republika As String
 
-                Advice = ""
-                ' Advice fills the republika column; it is chosen by ICO and stays empty for ICOs
+                Republika = ""
+                ' Republika fills the republika column; it is chosen by ICO and stays empty for ICOs
                 ' not listed here.
                 If ICO = "70599041" Then
-                    Advice = "Slovenská republika"
+                    Republika = "Slovenská republika"
                 End If
                 If ICO = "71540326" Or ICO = "24294195" Or ICO = "24719749" Then
-                    Advice = "Česká republika"
+                    Republika = "Česká republika"
                 End If
                 ' For these two ICOs a foreign-currency amount in CmCelkem replaces the CZK amount
                 ' on payment rows, and the country text comes from RefZeme2. If reading RefZeme2
@@ -203,32 +203,32 @@ Partial Public Class Form1
 
                     If DataGridHead.Rows(radek0).Cells("CmCelkem").Value <> "0" Then
                         If RelForUh = "4" Then
-                            CenaCm = DataGridHead.Rows(radek0).Cells("CmCelkem").Value
+                            Dobirka = DataGridHead.Rows(radek0).Cells("CmCelkem").Value
                         Else
-                            CenaCm = "0"
+                            Dobirka = "0"
                         End If
 
                     End If
 
                     Try
                         If (DataGridHead.Rows(radek0).Cells("RefZeme2").Value = 40) Then
-                            Advice = "Česká republika"
+                            Republika = "Česká republika"
                         End If
                         If ICO = "28788338" Then
                             If (DataGridHead.Rows(radek0).Cells("RefZeme2").Value = 187) Then
-                                Advice = "Slovenská republika"
+                                Republika = "Slovenská republika"
                             End If
                         End If
                         If ICO = "27321151" Then
                             If (DataGridHead.Rows(radek0).Cells("RefZeme2").Value = 193) Then
-                                Advice = "Slovenská republika"
+                                Republika = "Slovenská republika"
                             End If
                             If (DataGridHead.Rows(radek0).Cells("RefZeme2").Value = 63) Then
-                                Advice = "Finsko"
+                                Republika = "Finsko"
                             End If
                         End If
                     Catch ex As Exception
-                        Advice = "Česká republika"
+                        Republika = "Česká republika"
                     End Try
 
                 End If
@@ -236,7 +236,7 @@ Partial Public Class Form1
 
                 ' Field order matches the header written before the loop; ";;" leaves the "nic"
                 ' column empty, and VarSym goes into cislo_objednavky.
-                writer_GLS.WriteLine(CenaCm & ";" & CsvPole(Jmeno2) & ";" & CsvPole(Ulice2) & ";" & CsvPole(Obec2) & ";" & PSC2 & ";" & Advice & ";" & CsvPole(Tel) & ";" & VarSym & ";;" & CsvPole(TextEmail) & ";")
+                writer_GLS.WriteLine(Dobirka & ";" & CsvPole(Jmeno2) & ";" & CsvPole(Ulice2) & ";" & CsvPole(Obec2) & ";" & PSC2 & ";" & Republika & ";" & CsvPole(Tel) & ";" & VarSym & ";;" & CsvPole(TextEmail) & ";")
                 PocetZapsanych = PocetZapsanych + 1
 
 
@@ -275,7 +275,7 @@ Partial Public Class Form1
         ' InvalidCastException, which the row's Catch reports, and the row is skipped.
         Dim CenaCm2 As Integer
 
-        Dim shipmentPrice As String = "0"
+        Dim Cod As String = "0"
         Dim celkovaCena As Decimal
         '-------------------------------------------------------------------------------------HEAD
         Dim pocetZasilek As Integer = 0
@@ -335,13 +335,13 @@ Partial Public Class Form1
                 End If
 
                 If Zkratka = "BO" Then
-                    shipmentPrice = "30000"
+                    Cod = "30000"
                 End If
                 If Zkratka = "BB" Then
-                    shipmentPrice = "500"
+                    Cod = "500"
                 End If
                 If Zkratka = "BA" Or Zkratka = "R" Or Zkratka = "RD" Then
-                    shipmentPrice = "0"
+                    Cod = "0"
                 End If
 
                 RelForUh = DataGridHead.Rows(radek0).Cells("RelForUh").Value.ToString

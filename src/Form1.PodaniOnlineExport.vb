@@ -67,7 +67,7 @@ Partial Public Class Form1
         Dim VPrPref As String
         Dim Pozn As String
         Dim Email As String
-        Dim Master As Integer
+        Dim Dobirka As Integer
         Dim cislo_zasilky As String
         Dim i As Integer
         Dim PocetZapsanych As Integer = 0
@@ -244,18 +244,18 @@ Partial Public Class Form1
                 If RelForUh = "4" Then
                     If dopravce = "BO" Or dopravce = "BB" Or dopravce = "DR" Or dopravce = "NP" Or dopravce = "RR" Or dopravce = "NB" Then
                         RelForUh1 = "41"
-                        ' Master is an Integer, so the KcCelkem value is converted with VB
+                        ' Dobirka is an Integer, so the KcCelkem value is converted with VB
                         ' rounding, which rounds halves to even: 100.5 becomes 100 and 101.5
                         ' becomes 102. A DBNull value throws, and the row is skipped by the outer
                         ' catch.
-                        Master = DataGridHead.Rows(i).Cells("KcCelkem").Value
+                        Dobirka = DataGridHead.Rows(i).Cells("KcCelkem").Value
                     Else
                         RelForUh1 = "4"
-                        Master = DataGridHead.Rows(i).Cells("KcCelkem").Value
+                        Dobirka = DataGridHead.Rows(i).Cells("KcCelkem").Value
                     End If
                 Else
                     RelForUh1 = ""
-                    Master = 0
+                    Dobirka = 0
                 End If
 
 
@@ -450,9 +450,9 @@ Partial Public Class Form1
                     cislo_zasilky = DataGridHead.Rows(i).Cells("CisloObj").Value.ToString
                     ' This row has the same 20 semicolon-separated fields as the other branch,
                     ' plus a 21st field with the order number. Text holding a ";" is quoted.
-                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn) & ";" & cislo_zasilky)
+                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Dobirka & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn) & ";" & cislo_zasilky)
                 Else
-                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Master & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn))
+                    soubor.WriteLine(dopravce & ";" & CsvPole(firma) & ";" & CsvPole(jmeno) & ";" & CsvPole(ulice) & ";" & ulice1 & ";" & ulice2 & ";" & CsvPole(obec) & ";" & obec1 & ";" & Psc & ";" & Stat & ";" & CsvPole(Tel) & ";" & Cod & ";" & Dobirka & ";" & Hmotnost & ";" & RelForUh1 & ";" & VarSym2 & ";" & VarSym & ";" & CsvPole(Email) & ";" & Firma_text3 & ";" & CsvPole(Pozn))
                 End If
                 PocetZapsanych = PocetZapsanych + 1
 

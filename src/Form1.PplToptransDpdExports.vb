@@ -19,7 +19,7 @@ Partial Public Class Form1
         ' Encoding.Default is the machine's ANSI code page, so Czech diacritics in the CSV depend
         ' on the Windows locale.
         Dim encoding As Encoding = System.Text.Encoding.Default
-        Dim strCsvTitles As String
+        Dim strCsvRadek As String
         Dim OutFile1 As String
 
         ' A path ending in "\" is used as is. "C:\Export" gets the separator added, giving
@@ -63,7 +63,7 @@ Partial Public Class Form1
         Dim PocetZapsanych As Integer = 0
 
         Dim refERP_ad As String
-        Dim ZkratkaRefFirmy As String
+        Dim PPL_code_zeme As String
 
 
         ToolStripProgressBar1.PerformStep()
@@ -240,80 +240,80 @@ Partial Public Class Form1
                     ' Only under this ICO is the country taken from RefZeme2. A code not listed
                     ' leaves it empty. Every other ICO always gets "SK".
                     If ICO = "02617862" Then
-                        ZkratkaRefFirmy = ""
+                        PPL_code_zeme = ""
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 172 Then 'Rakousko
-                            ZkratkaRefFirmy = "AT"
+                            PPL_code_zeme = "AT"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 20 Then 'Belgie
-                            ZkratkaRefFirmy = "BE"
+                            PPL_code_zeme = "BE"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 41 Then 'Česká
-                            ZkratkaRefFirmy = "CZ"
+                            PPL_code_zeme = "CZ"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 148 Then 'Německo
-                            ZkratkaRefFirmy = "DE"
+                            PPL_code_zeme = "DE"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 43 Then 'Dánsko
-                            ZkratkaRefFirmy = "DK"
+                            PPL_code_zeme = "DK"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 50 Then 'Estonsko
-                            ZkratkaRefFirmy = "EE"
+                            PPL_code_zeme = "EE"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 209 Then 'Španělsko
-                            ZkratkaRefFirmy = "ES"
+                            PPL_code_zeme = "ES"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 56 Then 'Finsko
-                            ZkratkaRefFirmy = "FI"
+                            PPL_code_zeme = "FI"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 57 Then 'Francie
-                            ZkratkaRefFirmy = "FR"
+                            PPL_code_zeme = "FR"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 250 Then 'UK
-                            ZkratkaRefFirmy = "GB"
+                            PPL_code_zeme = "GB"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 125 Then 'Maďarko
-                            ZkratkaRefFirmy = "HU"
+                            PPL_code_zeme = "HU"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 211 Then 'Švýcarsko
-                            ZkratkaRefFirmy = "CH"
+                            PPL_code_zeme = "CH"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 81 Then 'Irsko
-                            ZkratkaRefFirmy = "IE"
+                            PPL_code_zeme = "IE"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 84 Then 'Italia
-                            ZkratkaRefFirmy = "IT"
+                            PPL_code_zeme = "IT"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 120 Then 'Litva
-                            ZkratkaRefFirmy = "LT"
+                            PPL_code_zeme = "LT"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 121 Then 'Lotyšsko
-                            ZkratkaRefFirmy = "LV"
+                            PPL_code_zeme = "LV"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 155 Then 'Nizozemsko
-                            ZkratkaRefFirmy = "NL"
+                            PPL_code_zeme = "NL"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 157 Then 'Norsko
-                            ZkratkaRefFirmy = "NO"
+                            PPL_code_zeme = "NO"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 170 Then 'Polsko
-                            ZkratkaRefFirmy = "PL"
+                            PPL_code_zeme = "PL"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 171 Then 'Portugalsko
-                            ZkratkaRefFirmy = "PT"
+                            PPL_code_zeme = "PT"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 210 Then 'Švédsko
-                            ZkratkaRefFirmy = "SE"
+                            PPL_code_zeme = "SE"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 190 Then 'Slovinsko
-                            ZkratkaRefFirmy = "SI"
+                            PPL_code_zeme = "SI"
                         End If
                         If DataGridHead.Rows(j).Cells("RefZeme2").Value = 189 Then 'Slovensko
-                            ZkratkaRefFirmy = "SK"
+                            PPL_code_zeme = "SK"
                         End If
 
                     Else
 
-                        ZkratkaRefFirmy = "SK"
+                        PPL_code_zeme = "SK"
 
 
                     End If
@@ -321,7 +321,7 @@ Partial Public Class Form1
 
                     ' Foreign row with 12 columns: company, name, street, city, postcode, phone,
                     ' amount, variable symbol, e-mail, note, country, "EUR".
-                    strCsvTitles = CsvPole(firma) & ";" &
+                    strCsvRadek = CsvPole(firma) & ";" &
                         CsvPole(jmeno) & ";" &
                         CsvPole(adresa1) & ";" &
                         CsvPole(mesto) & ";" &
@@ -331,16 +331,16 @@ Partial Public Class Form1
                         var_symb & ";" &
                         CsvPole(Email) & ";" &
                         CsvPole(poznamka_uh) & ";" &
-                        ZkratkaRefFirmy & ";" &
+                        PPL_code_zeme & ";" &
                         "EUR"
-                    objWriter.WriteLine(strCsvTitles)
+                    objWriter.WriteLine(strCsvRadek)
 
                 Else
 
                     ' The domestic row also has 12 columns. The two trailing separators leave
                     ' country and currency empty, so both layouts line up. A non-COD document
                     ' writes 0 as the amount.
-                    strCsvTitles = CsvPole(firma) & ";" &
+                    strCsvRadek = CsvPole(firma) & ";" &
                         CsvPole(jmeno) & ";" &
                         CsvPole(adresa1) & ";" &
                         CsvPole(mesto) & ";" &
@@ -351,7 +351,7 @@ Partial Public Class Form1
                         CsvPole(Email) & ";" &
                         CsvPole(poznamka_uh) & ";" &
                         ";" 'To atd za tim, protoze nepotrebuju parametry
-                    objWriter.WriteLine(strCsvTitles)
+                    objWriter.WriteLine(strCsvRadek)
 
                 End If
                 PocetZapsanych = PocetZapsanych + 1
@@ -432,7 +432,7 @@ Partial Public Class Form1
     Private Sub BtnDPDexport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDPDexport.Click
 
         Dim encoding As Encoding = System.Text.Encoding.Default
-        Dim strCsvTitles As String
+        Dim strCsvRadek As String
         Dim OutFile1 As String
 
         OutFile1 = Cesta_CSV_DPD.ToString & "DPD_export.csv"
@@ -677,7 +677,7 @@ Partial Public Class Form1
                 ' DPD row with 15 columns: name, company, street, city, postcode, country, phone,
                 ' two empty, COD amount, currency, fixed "0", variable symbol, note, e-mail. The
                 ' company is not replaced by the name here.
-                strCsvTitles = CsvPole(jmeno) & ";" &        'konečný
+                strCsvRadek = CsvPole(jmeno) & ";" &        'konečný
                     CsvPole(firma) & ";" &                   'konečný
                     CsvPole(adresa1) & ";" &                 'konečný
                     CsvPole(mesto) & ";" &                   'konečný
@@ -693,7 +693,7 @@ Partial Public Class Form1
                     CsvPole(poznamka) & ";" &                'konečný
                     CsvPole(Email)                       'konečný
 
-                objWriter.WriteLine(strCsvTitles)
+                objWriter.WriteLine(strCsvRadek)
                 PocetZapsanych = PocetZapsanych + 1
 
             Catch ex As Exception

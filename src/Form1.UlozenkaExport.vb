@@ -20,20 +20,20 @@ Partial Public Class Form1
     Private Sub BtnUlozenkaExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnUlozenkaExport.Click
         ' Encoding.Default is the machine's ANSI code page, so the accented header letters are
         ' written in that code page.
-        Dim EncUTF8 As System.Text.Encoding = System.Text.Encoding.Default
+        Dim Kodovani As System.Text.Encoding = System.Text.Encoding.Default
 
         'soubor pro export 
         Dim Soubor As String
         ' The file name is appended directly when the folder already ends in "\". Otherwise a
         ' separator is added. An empty folder gives "\Ulozenka_export.csv" on the current drive.
         Soubor = Cesta_CSV_VydejniMista.ToString + "Ulozenka_export.csv"
-        Dim strPrvniZnak1 As String = Microsoft.VisualBasic.Right(Cesta_CSV_VydejniMista.ToString, 1)
-        If strPrvniZnak1 = "\" Then
+        Dim strPosledniZnak As String = Microsoft.VisualBasic.Right(Cesta_CSV_VydejniMista.ToString, 1)
+        If strPosledniZnak = "\" Then
         Else
             Soubor = Cesta_CSV_VydejniMista.ToString + "\" + "Ulozenka_export.csv"
         End If
         ' False overwrites any earlier export instead of appending to it.
-        Dim objWriter As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(Soubor, False, EncUTF8)
+        Dim objWriter As System.IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(Soubor, False, Kodovani)
 
         'nazev sloupcu CSV
         objWriter.WriteLine("objednávka;jméno;příjmení;email;telefon;balíků;dobírka;heslo;vyzvednutí;podatelna;variabil;poznámka;kód zák.;plnoletost;prijimat_karty;firma;ulice;obec;psc;pojisteni;vaha;měna;stát;prepravní služba")
@@ -54,8 +54,8 @@ Partial Public Class Form1
         Dim RelForUh As String
         Dim VarSym As String
         Dim VyzvPobocka As String
-        Dim Dobírka As String
-        Dim CmCelkem As Decimal
+        Dim Pojisteni As String
+        Dim DobirkaCastka As Decimal
         Dim Menamista As String
         Dim StatMistoDoruceni As String
         Dim Poznamka1 As String
@@ -203,12 +203,12 @@ Partial Public Class Form1
                 End Try
 
 
-                ' The price list code depends on ICO and goes into the "podatelna" column. Any
+                ' The posting-office code depends on ICO and goes into the "podatelna" column. Any
                 ' other ICO leaves the column empty.
-                Dim Cena As String
-                Cena = ""
-                If ICO = "27085431" Then Cena = "ostra"
-                If ICO = "28798805" Then Cena = "4"
+                Dim Podatelna As String
+                Podatelna = ""
+                If ICO = "27085431" Then Podatelna = "ostra"
+                If ICO = "28798805" Then Podatelna = "4"
 
                 '***************************************************
 
@@ -287,12 +287,12 @@ Partial Public Class Form1
                             ' Only rows with RelForUh "4" carry an amount in the dobírka column.
                             ' All other rows get 0.
                             If RelForUh = "4" Then
-                                ' CmCelkem is a Decimal, so a foreign amount keeps its cents.
-                                CmCelkem = DataGridHead.Rows(iRadek).Cells("CmCelkem").Value
-                                Dobírka = ""
+                                ' DobirkaCastka is a Decimal, so a foreign amount keeps its cents.
+                                DobirkaCastka = DataGridHead.Rows(iRadek).Cells("CmCelkem").Value
+                                Pojisteni = ""
                             Else
-                                CmCelkem = 0
-                                Dobírka = ""
+                                DobirkaCastka = 0
+                                Pojisteni = ""
                             End If
                             StatMistoDoruceni = "SVK"
                             Menamista = "eur"
@@ -306,11 +306,11 @@ Partial Public Class Form1
                     Else
                         RelForUh = DataGridHead.Rows(iRadek).Cells("RelForUh").Value.ToString
                         If RelForUh = "4" Then
-                            CmCelkem = CInt(DataGridHead.Rows(iRadek).Cells("KcCelkem").Value)
-                            Dobírka = ""
+                            DobirkaCastka = CInt(DataGridHead.Rows(iRadek).Cells("KcCelkem").Value)
+                            Pojisteni = ""
                         Else
-                            CmCelkem = 0
-                            Dobírka = ""
+                            DobirkaCastka = 0
+                            Pojisteni = ""
                         End If
                         StatMistoDoruceni = ""
                         Menamista = "czk"
@@ -324,8 +324,8 @@ Partial Public Class Form1
 
                 '************************* Zápis do CSV ****************************
                 objWriter.WriteLine(CisloObjednávky & ";" & CsvPole(Jmeno2(0)) & ";" & CsvPole(Jmeno2(1)) & ";" & CsvPole(Email) & ";" & CsvPole(Telefon) & ";" & "1" & ";" & _
-                                    CmCelkem & ";" & "" & ";" & VyzvPobocka & ";" & Cena & ";" & VarSym & ";" & CsvPole(Pozn) & ";" & "" & ";" & "" & ";" & _
-                                    "1" & ";" & CsvPole(Firma) & ";" & CsvPole(Ulice) & ";" & CsvPole(Obec) & ";" & PSC & ";" & Dobírka & ";" & CsvPole(Poznamka1) & ";" & Menamista & ";" & _
+                                    DobirkaCastka & ";" & "" & ";" & VyzvPobocka & ";" & Podatelna & ";" & VarSym & ";" & CsvPole(Pozn) & ";" & "" & ";" & "" & ";" & _
+                                    "1" & ";" & CsvPole(Firma) & ";" & CsvPole(Ulice) & ";" & CsvPole(Obec) & ";" & PSC & ";" & Pojisteni & ";" & CsvPole(Poznamka1) & ";" & Menamista & ";" & _
                                     StatMistoDoruceni & ";" & strAKCE)
                 PocetZapsanych = PocetZapsanych + 1
 

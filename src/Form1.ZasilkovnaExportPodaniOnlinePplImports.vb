@@ -30,7 +30,7 @@ Partial Public Class Form1
         Dim Email, Pozn2 As String
 
         Dim Telefon, Jmeno, DisJmeno, VS, PobVyzvednuti, Firma, Ulice As String
-        Dim RadPrev As String
+        Dim CeleJmeno As String
         Dim PocetZapsanych As Integer = 0
         Dim Mesto, PSC As String
         Dim RelaceAS As String
@@ -44,13 +44,13 @@ Partial Public Class Form1
             Try
 
                 '###########################################################################################################################
-                RadPrev = DataGridHead.Rows(i2).Cells("Jmeno2").Value.ToString 'jmeno a prijmeni 
+                CeleJmeno = DataGridHead.Rows(i2).Cells("Jmeno2").Value.ToString 'jmeno a prijmeni 
                 Dim JmenoPrijmeni As String()
                 Try
                     ' Splitting on single spaces: "A B C" gives three tokens and only the first
                     ' two are written. The added space gives a name with no space an empty second
                     ' token.
-                    JmenoPrijmeni = (RadPrev & " ").Split(" ")
+                    JmenoPrijmeni = (CeleJmeno & " ").Split(" ")
                 Catch ex As Exception
                     MsgBox("Chyba 881 " + ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
                 End Try
@@ -154,9 +154,9 @@ Partial Public Class Form1
                     MsgBox("Chyba 883 " + ex.Message, MsgBoxStyle.Exclamation, "Chyba!")
                 End Try
 
-                Dim Kod_Laverne As String = ""
-                If ICO = "27085431" Then Kod_Laverne = "ostra"
-                If ICO = "28798805" Then Kod_Laverne = "4"
+                Dim Podatelna As String = ""
+                If ICO = "27085431" Then Podatelna = "ostra"
+                If ICO = "28798805" Then Podatelna = "4"
 
                 Dim RefOdkazDoObchodu As String = ""
                 Try
