@@ -206,35 +206,35 @@ Partial Public Class Form1
         Dim Zapis As Integer
         Dim VPrPrep As String
         Dim SearchVarSym As String
-        Dim SetKl As String
+        Dim SearchCisloZasilky As String
         Dim SaveFieldName As String
         If ImportSaveID = "PO" Then
             SearchVarSym = "Column23"
-            SetKl = "Column0"
+            SearchCisloZasilky = "Column0"
             SaveFieldName = ZasilkaPostaPole.ToString
             VPrPrep = "Česká pošta"
         End If
         If ImportSaveID = "PPL" Then
             SearchVarSym = "Column18"
-            SetKl = "Column1"
+            SearchCisloZasilky = "Column1"
             SaveFieldName = ZasilkaPPLpole.ToString
             VPrPrep = "PPL"
         End If
         If ImportSaveID = "ULOZENKA" Then
             SearchVarSym = "Column3"
-            SetKl = "Column0"
+            SearchCisloZasilky = "Column0"
             SaveFieldName = ZasilkaPPLpole.ToString
             VPrPrep = "Uloženka"
         End If
         If ImportSaveID = "Zasilkovna" Then
             If ICO = 27085431 Then
                 SearchVarSym = "Column4"
-                SetKl = "Column7"
+                SearchCisloZasilky = "Column7"
                 SaveFieldName = ZasilkaPPLpole.ToString
                 VPrPrep = "Zásilkovna"
             Else
                 SearchVarSym = "Column1"
-                SetKl = "Column2"
+                SearchCisloZasilky = "Column2"
                 SaveFieldName = ZasilkaPPLpole.ToString
             End If
         End If
@@ -248,7 +248,7 @@ Partial Public Class Form1
             For Each row As DataGridViewRow In DataGridCsvImport.Rows
                 Try
                     VarSym = row.Cells(SearchVarSym).Value.ToString
-                    CisloZasilky = row.Cells(SetKl).Value.ToString
+                    CisloZasilky = row.Cells(SearchCisloZasilky).Value.ToString
                 Catch Ex As Exception
                     MsgBox("Chyba 1A " & Ex.ToString, MsgBoxStyle.Exclamation)
                     VarSym = ""
@@ -306,9 +306,9 @@ Partial Public Class Form1
         Dim SenderText As String = SenderSMS.ToString()
 
         Dim TelText As String
-        Dim TelCislo As String
+        Dim CisloObjednavky As String
         Dim i As Integer = 0
-        Dim AKZ As String = ""
+        Dim LogText As String = ""
 
         Me.Cursor = Cursors.WaitCursor
         ToolStripProgressBar1.Minimum = 1
@@ -318,7 +318,7 @@ Partial Public Class Form1
         For j As Integer = 0 To DataGridHead.Rows.Count - 1
             Try
                 TelText = DataGridHead.Rows(j).Cells("Pozn2").Value.ToString()
-                TelCislo = DataGridHead.Rows(j).Cells("CisloObj").Value.ToString()
+                CisloObjednavky = DataGridHead.Rows(j).Cells("CisloObj").Value.ToString()
                 While InStr(TelText, " ") <> 0
                     TelText = Replace(TelText, " ", "")
                 End While
@@ -343,7 +343,7 @@ Partial Public Class Form1
                     End If
                 End If
                 Dim SmsText As String = TextSMS.ToString()
-                SmsText = Replace(SmsText, "#CisloObjednavky#", TelCislo)
+                SmsText = Replace(SmsText, "#CisloObjednavky#", CisloObjednavky)
                 Dim request = System.Net.WebRequest.Create("http://api.klikniavolej.cz:80/smsgateway.pl?user=" & UserText & "&password=" & PasswordText & "&number=420" & TelText & "&sender=420" & SenderText & "&text=" & SmsText & "&test=" & TestText & "&encoding=" & EncodingSMS)
                 Dim response As System.Net.HttpWebResponse = request.GetResponse()
                 Dim dataStream As IO.Stream = response.GetResponseStream()
@@ -351,10 +351,10 @@ Partial Public Class Form1
                 Dim sendOdpoved As String = reader.ReadToEnd()
                 If (Strings.Left(sendOdpoved.ToString, 2) = "OK") Then
                     i += 1
-                    AKZ = AKZ & sendOdpoved.ToString & vbCr & TelText & " - " & SmsText & vbCr
+                    LogText = LogText & sendOdpoved.ToString & vbCr & TelText & " - " & SmsText & vbCr
                 Else
                     MsgBox("Zpráva pro telefon " & TelText & " nebyla odeslána! Došlo k chybě! Log chyby: " & sendOdpoved.ToString, MsgBoxStyle.Critical)
-                    AKZ = AKZ & sendOdpoved.ToString & vbCr & SmsText & vbCr
+                    LogText = LogText & sendOdpoved.ToString & vbCr & SmsText & vbCr
                 End If
 
                 reader.Close()
@@ -369,7 +369,7 @@ Partial Public Class Form1
         Me.Cursor = Cursors.Arrow()
         Dim odsMsg As MsgBoxResult = MsgBox("Bylo úspěšně odesláno " & i.ToString & " SMS zpráv. Chcete vidět log zpracování?", MsgBoxStyle.YesNo)
         If odsMsg = MsgBoxResult.Yes Then
-            FormLog.RichTextBoxLog.Text = AKZ
+            FormLog.RichTextBoxLog.Text = LogText
             FormLog.Show()
         End If
     End Sub

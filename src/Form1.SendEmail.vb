@@ -16,7 +16,7 @@ Partial Public Class Form1
         Dim SMTP As New System.Net.Mail.SmtpClient
         Dim CelkovyPocetOdeslanychEmailu As Integer
 
-        Dim EmailPoliceText As String
+        Dim EmailPostaText As String
         Dim EmailPPLtext As String
         Dim EmailZasilkovnaText As String
         Dim EmailPodpisovaZpravaText As String
@@ -32,7 +32,7 @@ Partial Public Class Form1
             ' ReadToEnd consumes the whole stream, so the loop body runs at most once. An empty
             ' file leaves the variable unassigned.
             Do While SRPosta.EndOfStream <> True
-                EmailPoliceText = SRPosta.ReadToEnd()
+                EmailPostaText = SRPosta.ReadToEnd()
             Loop
             SRPosta.Close()
 
@@ -79,7 +79,7 @@ Partial Public Class Form1
             Dim ObecDorucovaciPrijemce As String
             Dim KcTotal As String
             Dim DobirkaMsg As String
-            Dim NumberOfPack As String
+            Dim CisloZasilky As String
 
             Dim OnlineTrackingLink As String
             Dim OnlineTrackingMsg As String
@@ -88,7 +88,7 @@ Partial Public Class Form1
             Dim TextTheEnd As String
 
             Dim HlaskaFakturaCelkem As String
-            Dim CarkaHTML As String
+            Dim PolozkyHTML As String
             Dim Prolinka As String
             Dim TextZasilky As String
             Dim SQL_Kolo As String
@@ -98,7 +98,7 @@ Partial Public Class Form1
             Dim SREmailPosta As StreamReader
             Dim SREmailPPL As StreamReader
             Dim SREmailZasilkovna As StreamReader
-            Dim SRPodpisZasilkovna As StreamReader
+            Dim SREmailPodpis As StreamReader
 
             'formatovani a odesilani emailu
             EmailPrijemce = DataGridHead.Rows(row).Cells("Utvar2").Value.ToString
@@ -109,7 +109,7 @@ Partial Public Class Form1
             Try
                 SREmailPosta = New StreamReader("EmailPosta.txt")
                 Do While SREmailPosta.EndOfStream <> True
-                    EmailPoliceText = SREmailPosta.ReadToEnd()
+                    EmailPostaText = SREmailPosta.ReadToEnd()
                 Loop
                 SREmailPosta.Close()
             Catch ex As Exception
@@ -134,18 +134,18 @@ Partial Public Class Form1
 
             End Try
             Try
-                SRPodpisZasilkovna = New StreamReader("EmailPodpis.txt")
-                Do While SRPodpisZasilkovna.EndOfStream <> True
-                    EmailPodpisovaZpravaText = SRPodpisZasilkovna.ReadToEnd()
+                SREmailPodpis = New StreamReader("EmailPodpis.txt")
+                Do While SREmailPodpis.EndOfStream <> True
+                    EmailPodpisovaZpravaText = SREmailPodpis.ReadToEnd()
                 Loop
-                SRPodpisZasilkovna.Close()
+                SREmailPodpis.Close()
             Catch ex As Exception
 
             End Try
 
 
             CisloObjednavky = DataGridHead.Rows(row).Cells("CisloObj").Value.ToString
-            EmailPoliceText = Replace(EmailPoliceText, "#CisloObjednavky#", CisloObjednavky)
+            EmailPostaText = Replace(EmailPostaText, "#CisloObjednavky#", CisloObjednavky)
             EmailPPLtext = Replace(EmailPPLtext, "#CisloObjednavky#", CisloObjednavky)
             EmailZasilkovnaText = Replace(EmailZasilkovnaText, "#CisloObjednavky#", CisloObjednavky)
 
@@ -174,14 +174,14 @@ Partial Public Class Form1
             End If
 
             ' kontrola cisla zasilky
-            NumberOfPack = ""
+            CisloZasilky = ""
             ' With the setting "false" the shipment number stays empty, so the length check below
             ' ends the run at the first row.
             If CisloZasilkyEmail.ToString <> "false" Then
-                NumberOfPack = DataGridHead.Rows(row).Cells(CisloZasilkyEmail.ToString).Value.ToString
+                CisloZasilky = DataGridHead.Rows(row).Cells(CisloZasilkyEmail.ToString).Value.ToString
             End If
             ' kontrola delky retezce
-            If Len(NumberOfPack) < 5 Then
+            If Len(CisloZasilky) < 5 Then
                 MsgBox("Chyba! Není vloženo číslo zásilky - procedura odesílání bude ukončena!", MsgBoxStyle.Exclamation, "Chyba při sestavování emailu")
                 ToolStripProgressBar1.Visible = False
                 Me.Cursor = Cursors.Arrow
@@ -189,12 +189,12 @@ Partial Public Class Form1
                 Exit Sub
             End If
 
-            If NumberOfPack.StartsWith("BO") Or NumberOfPack.StartsWith("BA") Or NumberOfPack.StartsWith("BB") Or NumberOfPack.StartsWith("RR") Or NumberOfPack.StartsWith("DR") Or NumberOfPack.StartsWith("NP") Then 'nastaveni online trackingu pro CP/Zasilkovnu
-                OnlineTrackingLink = "http://www.postaonline.cz/trackandtrace/-/zasilka/" & NumberOfPack
-                OnlineTrackingMsg = "<p>Číslo Vaší zásilky je " & NumberOfPack & "<BR>Pohyb zásilky lze kdykoliv ověřit na stránkách České pošty po kliknutí na tento odkaz: <a href = " & OnlineTrackingLink & ">" & NumberOfPack & "</a></p>"
-            ElseIf NumberOfPack.StartsWith("810") Or NumberOfPack.StartsWith("407") Or NumberOfPack.StartsWith("807") Or NumberOfPack.StartsWith("207") Then 'nastaveni online trackingu pro PPL
-                OnlineTrackingLink = "http://www.ppl.cz/main2.aspx?cls=Package&idSearch=" & NumberOfPack
-                OnlineTrackingMsg = "<p>Číslo Vaší zásilky je " & NumberOfPack & "<BR>Pohyb zásilky lze <b>následující pracovní den </b>ověřit u společnosti PPL po kliknutí na tento odkaz: <a href = " & OnlineTrackingLink & ">" & NumberOfPack & "</a></p>"
+            If CisloZasilky.StartsWith("BO") Or CisloZasilky.StartsWith("BA") Or CisloZasilky.StartsWith("BB") Or CisloZasilky.StartsWith("RR") Or CisloZasilky.StartsWith("DR") Or CisloZasilky.StartsWith("NP") Then 'nastaveni online trackingu pro CP/Zasilkovnu
+                OnlineTrackingLink = "http://www.postaonline.cz/trackandtrace/-/zasilka/" & CisloZasilky
+                OnlineTrackingMsg = "<p>Číslo Vaší zásilky je " & CisloZasilky & "<BR>Pohyb zásilky lze kdykoliv ověřit na stránkách České pošty po kliknutí na tento odkaz: <a href = " & OnlineTrackingLink & ">" & CisloZasilky & "</a></p>"
+            ElseIf CisloZasilky.StartsWith("810") Or CisloZasilky.StartsWith("407") Or CisloZasilky.StartsWith("807") Or CisloZasilky.StartsWith("207") Then 'nastaveni online trackingu pro PPL
+                OnlineTrackingLink = "http://www.ppl.cz/main2.aspx?cls=Package&idSearch=" & CisloZasilky
+                OnlineTrackingMsg = "<p>Číslo Vaší zásilky je " & CisloZasilky & "<BR>Pohyb zásilky lze <b>následující pracovní den </b>ověřit u společnosti PPL po kliknutí na tento odkaz: <a href = " & OnlineTrackingLink & ">" & CisloZasilky & "</a></p>"
             Else 'pokud tam je cislo, co nepoznam, tak posilam email bez trackingu
                 OnlineTrackingMsg = ""
             End If
@@ -207,7 +207,7 @@ Partial Public Class Form1
                 TextTheEnd = "<p>Během cca. deseti dnů obdržíte email s dotazníkem spokojenosti zákazníka od společnosti Heuréka. Rádi bychom Vás požádali o vyplnění těchto několika otázek.<BR>Děkujeme za Vaši důvěru.</p>"
                 HlaskaFakturaCelkem = "<B><I>Faktura celkem:      " & KcTotal & " Kč včetně DPH</I></B>"
                 Prolinka = "<hr>"
-                CarkaHTML = "<p>Zásilka obsahuje následující položky:<table>"
+                PolozkyHTML = "<p>Zásilka obsahuje následující položky:<table>"
                 ' The invoice ID links the items in FApol through RefAg.
                 CisloFaktury = DataGridHead.Rows(row).Cells("ID").Value
                 ' Fill appends rows to the table, so the previous invoice's items have to be
@@ -277,26 +277,26 @@ Partial Public Class Form1
                     ' If an invoice has no items, the loop body never runs and the email contains
                     ' an empty table.
                     For countDgrid = 0 To DataGridFa.Rows.Count - 2 'posledni radek je prazdny - ignoruji
-                        Dim NewePrice As String
-                        NewePrice = DataGridFa.Rows(countDgrid).Cells("KcJedn").Value.ToString
+                        Dim CenaPolozky As String
+                        CenaPolozky = DataGridFa.Rows(countDgrid).Cells("KcJedn").Value.ToString
                         ' For example, "199,0000" becomes "199,00" before it goes into the item
                         ' table; the whole part is left as it is.
-                        If NewePrice Like "*[.,]0000" Then NewePrice = Strings.Left(NewePrice, Len(NewePrice) - 2)
-                        CarkaHTML = CarkaHTML & "<tr><td>" & DataGridFa.Rows(countDgrid).Cells("SText").Value.ToString & "</td><td>&nbsp; &nbsp;" & DataGridFa.Rows(countDgrid).Cells("Mnozstvi").Value.ToString & DataGridFa.Rows(countDgrid).Cells("MJ").Value.ToString & "</td><td>&nbsp; &nbsp;" & NewePrice & "Kč</td></tr>"
+                        If CenaPolozky Like "*[.,]0000" Then CenaPolozky = Strings.Left(CenaPolozky, Len(CenaPolozky) - 2)
+                        PolozkyHTML = PolozkyHTML & "<tr><td>" & DataGridFa.Rows(countDgrid).Cells("SText").Value.ToString & "</td><td>&nbsp; &nbsp;" & DataGridFa.Rows(countDgrid).Cells("Mnozstvi").Value.ToString & DataGridFa.Rows(countDgrid).Cells("MJ").Value.ToString & "</td><td>&nbsp; &nbsp;" & CenaPolozky & "Kč</td></tr>"
                     Next
-                    CarkaHTML = CarkaHTML & "</table></p>"
+                    PolozkyHTML = PolozkyHTML & "</table></p>"
                 Catch ex As Exception
                     MsgBox(ex.ToString)
                 End Try
                 'sestaveni emailu pro odeslani
-                If NumberOfPack.StartsWith("BO") Or NumberOfPack.StartsWith("BA") Or NumberOfPack.StartsWith("BB") Or NumberOfPack.StartsWith("RR") Or NumberOfPack.StartsWith("DR") Or NumberOfPack.StartsWith("NP") Then 'podminka pro CP/Zasilkovnu
-                    EmailText = TextNadpisEmailu & EmailPoliceText & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
-                ElseIf NumberOfPack.StartsWith("810") Or NumberOfPack.StartsWith("407") Or NumberOfPack.StartsWith("807") Or NumberOfPack.StartsWith("207") Then ' podminka pro PPL
-                    EmailText = TextNadpisEmailu & EmailPPLtext & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
-                ElseIf NumberOfPack.StartsWith("Z") Then 'podminka pro Zasilkovnu
-                    EmailText = TextNadpisEmailu & EmailZasilkovnaText & CarkaHTML & KcTotal & DobirkaMsg & EmailPodpisovaZpravaText
+                If CisloZasilky.StartsWith("BO") Or CisloZasilky.StartsWith("BA") Or CisloZasilky.StartsWith("BB") Or CisloZasilky.StartsWith("RR") Or CisloZasilky.StartsWith("DR") Or CisloZasilky.StartsWith("NP") Then 'podminka pro CP/Zasilkovnu
+                    EmailText = TextNadpisEmailu & EmailPostaText & PolozkyHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
+                ElseIf CisloZasilky.StartsWith("810") Or CisloZasilky.StartsWith("407") Or CisloZasilky.StartsWith("807") Or CisloZasilky.StartsWith("207") Then ' podminka pro PPL
+                    EmailText = TextNadpisEmailu & EmailPPLtext & PolozkyHTML & KcTotal & DobirkaMsg & TextZasilky & OnlineTrackingMsg & EmailPodpisovaZpravaText
+                ElseIf CisloZasilky.StartsWith("Z") Then 'podminka pro Zasilkovnu
+                    EmailText = TextNadpisEmailu & EmailZasilkovnaText & PolozkyHTML & KcTotal & DobirkaMsg & EmailPodpisovaZpravaText
                 Else ' cislo, co nepoznam: email bez sablony dopravce a bez trackingu
-                    EmailText = TextNadpisEmailu & CarkaHTML & KcTotal & DobirkaMsg & TextZasilky & EmailPodpisovaZpravaText
+                    EmailText = TextNadpisEmailu & PolozkyHTML & KcTotal & DobirkaMsg & TextZasilky & EmailPodpisovaZpravaText
                 End If
 
                 ' The bar moves only for rows that have an email address, so it may not reach
