@@ -1,4 +1,3 @@
-Option Explicit Off
 Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports System.Text
