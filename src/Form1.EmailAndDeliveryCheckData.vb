@@ -8,7 +8,7 @@ Partial Public Class Form1
 
     Private Sub PridejEmaily()
         'And then read emails for Data base or from Active Directory
-        Dim emailAD As String
+        Dim emailFA As String
         Dim NewEmail As String
         Dim i, j As Integer
 
@@ -43,9 +43,9 @@ Partial Public Class Form1
         ElseIf EmailFromAD.ToString = "Email" Then
             For j = 0 To DataGridHead.RowCount - 1
                 Try
-                    emailAD = DataGridHead.Rows(j).Cells("Email").Value.ToString
-                    If emailAD <> "" Then
-                        DataGridHead.Rows(j).Cells("Utvar2").Value = emailAD.ToString
+                    emailFA = DataGridHead.Rows(j).Cells("Email").Value.ToString
+                    If emailFA <> "" Then
+                        DataGridHead.Rows(j).Cells("Utvar2").Value = emailFA.ToString
                     Else
                         DataGridHead.Rows(j).Cells("Utvar2").Value = "chybí email"
                     End If

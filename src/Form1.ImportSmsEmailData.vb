@@ -449,14 +449,14 @@ Partial Public Class Form1
         Dim PhoneNumber As String
         Try
 
-            Dim my As Integer
-            For my = 0 To DataGridHead.RowCount - 1
+            Dim radek As Integer
+            For radek = 0 To DataGridHead.RowCount - 1
                 ' The value is reset per row so a number cannot carry over to a row without one.
                 PhoneNumber = ""
 
                 If TelefonFromAD.ToString() = "true" Then
                     Dim Myref As String
-                    Myref = DataGridHead.Rows(my).Cells("RefAD").Value.ToString()
+                    Myref = DataGridHead.Rows(radek).Cells("RefAD").Value.ToString()
 
                     Dim i As Integer
                     For i = 0 To DataGridViewAD.Rows.Count - 1
@@ -480,7 +480,7 @@ Partial Public Class Form1
                 ElseIf TelefonFromAD.ToString() <> "true" Then
                     ' Any setting other than "true" or "false" is taken as a column name in
                     ' DataGridHead. An unknown name raises, ends the whole loop and is reported.
-                    PhoneNumber = DataGridHead.Rows(my).Cells(TelefonFromAD.ToString()).Value.ToString()
+                    PhoneNumber = DataGridHead.Rows(radek).Cells(TelefonFromAD.ToString()).Value.ToString()
                 End If
 
                 If TelefonEditFormat.ToString() = "true" Then
@@ -499,9 +499,9 @@ Partial Public Class Form1
                 If PhoneNumber <> "" Then
                     ' The number is written into Pozn2, which the SMS view heads "Telefonní
                     ' číslo". Rows without one get the marker text instead of an empty cell.
-                    DataGridHead.Rows(my).Cells("Pozn2").Value = PhoneNumber.ToString()
+                    DataGridHead.Rows(radek).Cells("Pozn2").Value = PhoneNumber.ToString()
                 Else
-                    DataGridHead.Rows(my).Cells("Pozn2").Value = "chybí tel. číslo"
+                    DataGridHead.Rows(radek).Cells("Pozn2").Value = "chybí tel. číslo"
                 End If
 
             Next
